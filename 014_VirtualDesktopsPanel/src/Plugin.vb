@@ -4,7 +4,7 @@ Public Class Plugin
     Implements DesktopSidebar.IPlugin
     Implements DesktopSidebar.IPanelCreator
 
-    Public Sub Help() Implements DesktopSidebar.IPlugin.Help
+    Public Sub Help()
 
     End Sub
 
