@@ -40,6 +40,73 @@ namespace PluginTests
             do { Application.DoEvents(); System.Threading.Thread.Sleep(5); } while (DateTime.Now < end);
         }
 
+        /// <summary>Once a form that matches is shown (a modal dialog or message box), acts on it.</summary>
+        public static void WhenShown(Func<Form, bool> match, Action<Form> act)
+        {
+            Timer timer = new Timer { Interval = 50 };
+            timer.Tick += delegate
+            {
+                foreach (Form form in Application.OpenForms)
+                    if (form.Visible && match(form)) { timer.Dispose(); act(form); return; }
+            };
+            timer.Start();
+        }
+
+        public static void WhenShown<T>(Action<T> act) where T : Form
+        {
+            WhenShown(form => form is T, form => act((T)form));
+        }
+
+        /// <summary>Answers the message box that shows text by clicking its button named answer.</summary>
+        public static void AnswerMessage(string text, string answer, Action<string> seen = null)
+        {
+            WhenShown(form => form.GetType().Name == "MessageBoxForm" && Texts(form).Contains(text), form =>
+            {
+                if (seen != null) seen(Texts(form));
+                Click(form, answer);
+            });
+        }
+
+        static string Texts(Control control)
+        {
+            string text = control.Text + "\n";
+            foreach (Control child in control.Controls) text += Texts(child);
+            return text + GetMessageText(control);
+        }
+
+        static string GetMessageText(Control control)
+        {
+            System.Reflection.FieldInfo field = control.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            return field == null ? "" : (string)field.GetValue(control);
+        }
+
+        /// <summary>Clicks the button whose text is text (an ampersand aside).</summary>
+        public static void Click(Control root, string text)
+        {
+            Button button = Find<Button>(root, b => b.Text.Replace("&", "") == text);
+            Assert.NotNull(button);
+            button.PerformClick();
+        }
+
+        /// <summary>Right-click on the panel's caption, then the menu item named text.</summary>
+        public static void Choose(PanelSite site, string text)
+        {
+            foreach (ToolStripItem item in site.Menu(System.Drawing.Point.Empty).Items)
+                if (item.Text == text) { item.PerformClick(); return; }
+            Assert.True(false, "no menu item " + text);
+        }
+
+        public static T Find<T>(Control root, Func<T, bool> match) where T : Control
+        {
+            if (root is T && match((T)root)) return (T)root;
+            foreach (Control child in root.Controls)
+            {
+                T found = Find<T>(child, match);
+                if (found != null) return found;
+            }
+            return null;
+        }
+
         public static T Find<T>(Control root) where T : Control
         {
             if (root is T) return (T)root;
