@@ -29,7 +29,7 @@ namespace StartMenu
         static extern bool GetWindowRect(IntPtr hWnd, out RECT lpRect);
 
         const uint WM_SYSCOMMAND = 0x112;
-        const uint SC_TASKLIST = 0xF110;
+        const uint SC_TASKLIST = 0xF130;
 
         const uint SWP_NOZORDED = 0x0001;
         const uint SWP_NOSIZE = 0x0004;

@@ -88,6 +88,13 @@ namespace PluginTests
             button.PerformClick();
         }
 
+        /// <summary>A left click on the control, as the user makes it.</summary>
+        public static void ClickOn(Control control)
+        {
+            typeof(Control).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .Invoke(control, new object[] { EventArgs.Empty });
+        }
+
         /// <summary>Right-click on the panel's caption, then the menu item named text.</summary>
         public static void Choose(PanelSite site, string text)
         {
