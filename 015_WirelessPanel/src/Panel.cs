@@ -434,12 +434,12 @@ namespace WirelessPanel
 		}
 
 		/// <summary>
-		/// Returns the last active adapter's reading. It returns 0 when no adapter matches and -999
+		/// Returns the last active adapter's reading. It returns -999 when no adapter matches or
 		/// when the query or the conversion throws.
 		/// </summary>
 		private double GetSignalStrength()
 		{
-			double strength = 0;
+			double strength = -999;
 			try
 			{
 				ManagementObjectSearcher searcher = new ManagementObjectSearcher("root\\WMI", "SELECT * FROM MSNdis_80211_ReceivedSignalStrength WHERE active=true");

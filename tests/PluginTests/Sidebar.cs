@@ -89,10 +89,13 @@ namespace PluginTests
         }
 
         /// <summary>A left click on the control, as the user makes it.</summary>
-        public static void ClickOn(Control control)
+        public static void ClickOn(Control control) { Raise(control, "OnClick", EventArgs.Empty); }
+
+        /// <summary>Raises one of the control's events (OnClick, OnMouseHover, ...) as Windows Forms does.</summary>
+        public static void Raise(Control control, string method, EventArgs args)
         {
-            typeof(Control).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
-                .Invoke(control, new object[] { EventArgs.Empty });
+            typeof(Control).GetMethod(method, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .Invoke(control, new object[] { args });
         }
 
         /// <summary>Right-click on the panel's caption, then the menu item named text.</summary>
