@@ -50,6 +50,7 @@ namespace NotesEditor
 		public Panel()
 		{
 			this.Resize += new System.EventHandler(this.Panel_Resize);
+			this.Paint += new System.Windows.Forms.PaintEventHandler(this.Panel_Paint);
 		}
 		
 		protected override void Dispose(bool disposing)
