@@ -116,11 +116,12 @@ namespace SidebarHost
             }
         }
 
-        /// <summary>Each second; every 60th tick is a minute tick.</summary>
+        /// <summary>Each second, then the panels are laid out again for what they now hold; every 60th tick is a minute tick.</summary>
         public void Tick()
         {
             ticks++;
             foreach (PanelSite site in Panels.ToArray()) site.Panel.Tick(ticks % 60 == 0);
+            ArrangePanels();
         }
 
         /// <summary>Writes every panel's settings to the settings file.</summary>

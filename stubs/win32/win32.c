@@ -103,7 +103,8 @@ unsigned long FindWindowA(const char *cls, const char *title)
     if (!d) return 0;
     begin();
     Window found = find_top(d, DefaultRootWindow(d), cls, title, 0);
-    return end(d) ? found : 0;
+    end(d); /* a window that closed meanwhile is passed over */
+    return found;
 }
 unsigned long FindWindow(const char *cls, const char *title) { return FindWindowA(cls, title); }
 

@@ -103,7 +103,7 @@ namespace PluginTests
         {
             foreach (ToolStripItem item in site.Menu(System.Drawing.Point.Empty).Items)
                 if (item.Text == text) { item.PerformClick(); return; }
-            Assert.True(false, "no menu item " + text);
+            Assert.Fail("no menu item " + text);
         }
 
         public static T Find<T>(Control root, Func<T, bool> match) where T : Control

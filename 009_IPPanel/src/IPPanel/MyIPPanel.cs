@@ -658,15 +658,14 @@ namespace IPPanel
                                         cap = m_output.AddRow();
                                         // Captions are expected to look like "[index] name".
                                         // Remove(0, i + 2) drops the bracket and the space after
-                                        // it, giving cc as the name. Trim with cc's characters
-                                        // then strips those characters from both ends of the
-                                        // caption, which leaves the bracketed index as ccn. For
+                                        // it, giving cc as the name, and the part up to the
+                                        // bracket is the bracketed index ccn. For
                                         // example, "[00000007] Ethernet" gives cc "Ethernet" and
-                                        // ccn "[00000007]". If there is no "]", i is -1 and
-                                        // nothing is removed.
+                                        // ccn "[00000007]". If there is no "]", nothing is
+                                        // removed.
                                         int i = objReturn["Caption"].ToString().IndexOf("]");
-                                        string cc = objReturn["Caption"].ToString().Remove(0, i + 2);
-                                        string ccn = objReturn["Caption"].ToString().Trim(cc.ToCharArray());
+                                        string cc = objReturn["Caption"].ToString().Remove(0, i < 0 ? 0 : i + 2);
+                                        string ccn = objReturn["Caption"].ToString().Substring(0, i + 1);
                                         if (VCAP == false)
                                             cap.SetText(CAP + cc + "  " + ccn);
                                         else cap.SetText(CAP + "\n" + cc + "  " + ccn);
@@ -862,8 +861,8 @@ namespace IPPanel
                                 IListRow cap;
                                 cap = m_output.AddRow();
                                 int i = objReturn["Caption"].ToString().IndexOf("]");
-                                string cc = objReturn["Caption"].ToString().Remove(0, i + 2);
-                                string ccn = objReturn["Caption"].ToString().Trim(cc.ToCharArray());
+                                string cc = objReturn["Caption"].ToString().Remove(0, i < 0 ? 0 : i + 2);
+                                string ccn = objReturn["Caption"].ToString().Substring(0, i + 1);
                                 if (VCAP == false)
                                     cap.SetText(CAP + cc + "  " + ccn);
                                 else cap.SetText(CAP + "\n" + cc + "  " + ccn);
@@ -1069,71 +1068,67 @@ namespace IPPanel
                         webResponse.Close();
                 }
                 // This fetches the address again at click time instead of reading it from the row,
-                // so the copied value can differ from the one shown, or be null.
-                Clipboard.SetDataObject(response);
+                // so the copied value can differ from the one shown; a failed fetch copies nothing.
+                if (response != null)
+                    Clipboard.SetDataObject(response);
             }
             if (rar == 3)
             {
                 cb = row.GetText();
-                // TrimStart takes a set of characters, not a prefix. It strips every leading
-                // character that appears anywhere in the label, so a value that begins with one of
-                // those characters loses it too. Rows built with the label on its own line keep
-                // the leading newline unless the label holds "\n".
-                String cbb = cb.TrimStart(CAP.ToCharArray());
+                // The label is stripped as a prefix, with the newline of the vertical layout.
+                String cbb = StripLabel(cb, CAP);
                 Clipboard.SetDataObject(cbb);
             }
             if (rar == 4)
             {
                 cb = row.GetText();
-                String cbb = cb.TrimStart(HN.ToCharArray());
+                String cbb = StripLabel(cb, HN);
                 Clipboard.SetDataObject(cbb);
             }
             if (rar == 5)
             {
                 cb = row.GetText();
-                String cbb = cb.TrimStart(DSN.ToCharArray());
+                String cbb = StripLabel(cb, DSN);
                 Clipboard.SetDataObject(cbb);
             }
             if (rar == 6)
             {
                 cb = row.GetText();
-                String cbb = cb.TrimStart(SN.ToCharArray());
+                String cbb = StripLabel(cb, SN);
                 Clipboard.SetDataObject(cbb);
             }
             if (rar == 7)
             {
                 cb = row.GetText();
-                String cbb = cb.TrimStart(PHIP.ToCharArray());
+                String cbb = StripLabel(cb, PHIP);
                 Clipboard.SetDataObject(cbb);
             }
             if (rar == 8)
             {
                 cb = row.GetText();
-                String cbb = cb.TrimStart(DG.ToCharArray());
+                String cbb = StripLabel(cb, DG);
                 Clipboard.SetDataObject(cbb);
             }
             if (rar == 9)
             {
                 cb = row.GetText();
-                String cbb = cb.TrimStart(DOM.ToCharArray());
+                String cbb = StripLabel(cb, DOM);
                 Clipboard.SetDataObject(cbb);
             }
             if (rar == 10)
             {
                 cb = row.GetText();
-                String cbb = cb.TrimStart(NAIP.ToCharArray());
+                String cbb = StripLabel(cb, NAIP);
                 Clipboard.SetDataObject(cbb);
             }
 
             // DNS rows are tagged 11, 12, 13 and so on, and iie5 ends one past the last tag
-            // Updatet gave out. A DNS row only copies while iie5 still holds that count.
-            // OnShowDetails sets iie5 to 9, and after that the loop matches no DNS row until the
-            // next refresh.
+            // Updatet gave out.
             for (int i = 11; i < iie5; i++)
                 if (rar == i)
                 {
                     cb = row.GetText();
-                    String cbb = cb.TrimStart(DS.ToCharArray());
+                    String cbb = StripLabel(cb, DS);
                     Clipboard.SetDataObject(cbb);
                 }
 
@@ -1269,6 +1264,17 @@ namespace IPPanel
             }
         }
 
+
+		/// <summary>
+		/// The row's value: its text without the label prefix and the newline that follows the
+		/// label in the vertical layout.
+		/// </summary>
+		private static string StripLabel(string text, string label)
+		{
+			if (label != null && text.StartsWith(label))
+				text = text.Substring(label.Length);
+			return text.TrimStart('\n');
+		}
 
 		public static Boolean IsConnectedToInternet()
 		{
@@ -1496,16 +1502,15 @@ namespace IPPanel
                     // Rebuilds the WMI caption "[index] name" from the row text "label name
                     // [index]", so it can be matched against Caption below. capx is the bracket
                     // part onward, and the label, the optional newline, capx and the trailing
-                    // spaces are peeled off around the name. These are character-set trims, so the
-                    // same caveats as in OnClick apply.
+                    // spaces are peeled off around the name.
                     int i = cpa.IndexOf("[");
                     string capx = cpa.Remove(0, i);
-                    string capp = cpa.TrimStart(CAP.ToCharArray());
+                    string capp = StripLabel(cpa, CAP);
                     string capp2;
                     if (VCAP == true)
                         capp2 = capp.TrimStart("\n".ToCharArray());
                     else capp2 = capp;
-                    string capp3 = capp2.TrimEnd(capx.ToCharArray());
+                    string capp3 = capp2.Substring(0, capp2.Length - capx.Length);
                     string capp4 = capp3.TrimEnd(" ".ToCharArray());
                     string capp5 = capx + " " + capp4;
                     ITextDetailsWnd navgdet = m_sidebar.GetControlFactory().CreateTextDetailsWnd();
@@ -1535,8 +1540,8 @@ namespace IPPanel
                                     if (CCAP == true)
                                     {
                                         int ii = objReturn["Caption"].ToString().IndexOf("]");
-                                        string cc = objReturn["Caption"].ToString().Remove(0, ii + 2);
-                                        string ccn = objReturn["Caption"].ToString().Trim(cc.ToCharArray());
+                                        string cc = objReturn["Caption"].ToString().Remove(0, ii < 0 ? 0 : ii + 2);
+                                        string ccn = objReturn["Caption"].ToString().Substring(0, ii + 1);
                                         r1 = CAP + cc + "  " + ccn;
                                     }
                                     if (CNAIP == true)
@@ -1576,10 +1581,6 @@ namespace IPPanel
                                     }
                                     if (CDS == true)
                                     {
-                                        // This sets the shared counter that OnClick uses as the
-                                        // upper bound for DNS tags. Starting it at 9 stops clicks
-                                        // on DNS rows from copying until Updatet runs again.
-                                        iie5 = 9;
                                         bool dig = true;
                                         // rn holds one line per DNS server, with the label only on
                                         // the first. It has 30 slots, so more servers than that
@@ -1615,9 +1616,7 @@ namespace IPPanel
                                         }
                                         catch
                                         {
-                                            // The domain fallback uses the MAC label PHIP, not
-                                            // DOM.
-                                            r7 = PHIP + "N/A";
+                                            r7 = DOM + "N/A";
                                         }
                                     }
                                     if (CDG == true)
