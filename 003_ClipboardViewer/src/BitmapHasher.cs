@@ -47,5 +47,32 @@ namespace ClipboardViewer
 				CRCTable[i] = CRCValue;
 			}
 		} //***********************************************************************//
+
+		/// <summary>
+		/// The CRC-32 of the bitmap's pixels, read row by row as 32-bit ARGB, so two bitmaps with
+		/// the same pixels hash alike whatever their format.
+		/// </summary>
+		public static uint GetBitmapHashValue(System.Drawing.Bitmap bitmap)
+		{
+			System.Drawing.Rectangle area = new System.Drawing.Rectangle(0, 0, bitmap.Width, bitmap.Height);
+			System.Drawing.Imaging.BitmapData data = bitmap.LockBits(area, System.Drawing.Imaging.ImageLockMode.ReadOnly,
+				System.Drawing.Imaging.PixelFormat.Format32bppArgb);
+			byte[] row = new byte[bitmap.Width * 4];
+			uint CRCValue = 0xffffffff;
+			try
+			{
+				for(int y = 0; y < bitmap.Height; y++)
+				{
+					System.Runtime.InteropServices.Marshal.Copy(new System.IntPtr(data.Scan0.ToInt64() + (long)y * data.Stride), row, 0, row.Length);
+					foreach(byte b in row)
+						CRCValue = CRCTable[(CRCValue ^ b) & 0xff] ^ (CRCValue >> 8);
+				}
+			}
+			finally
+			{
+				bitmap.UnlockBits(data);
+			}
+			return ~CRCValue;
+		}
 	}
 }

@@ -155,6 +155,7 @@ namespace ClipboardViewer
             if (m_ClipObjectStore.m_ClipObjects.Count > m_MaxEntries)
             {
               m_ClipObjectStore.m_ClipObjects.RemoveRange(m_MaxEntries, m_ClipObjectStore.m_ClipObjects.Count - m_MaxEntries);
+              SaveClipboardData();
             }
           }
 
@@ -1149,6 +1150,7 @@ namespace ClipboardViewer
           {
             m_ClipObjectStore.m_ClipObjects.RemoveAt(rownum);
             AddClipsToOutput();
+            SaveClipboardData();
             if (rownum == 0 && m_ClipObjectStore.m_ClipObjects.Count > 0)
             {
               m_ClipboardNotificationForm.ClearClipboard();

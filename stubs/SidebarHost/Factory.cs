@@ -3,6 +3,7 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.IO;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using DesktopSidebar;
@@ -19,7 +20,7 @@ namespace SidebarHost
         public ControlFactory(Host host) { this.host = host; }
 
         public ITextOutput CreateTextOutput() { return new TextOutput(); }
-        public IListOutput CreateListOutput() { return new ListOutput(); }
+        public IListOutput CreateListOutput() { return new ListOutput(host); }
         public IBarChart CreateBarChart() { return new BarChart(); }
         public ISkinButton CreateSkinButton() { return new SkinButton(); }
         public IDetailsWnd CreateDetailsWnd() { return new DetailsWnd(this); }
@@ -115,6 +116,9 @@ namespace SidebarHost
         ListRow hovered;
         IDetailsWnd details;
         readonly Timer showDetails = new Timer();
+        readonly Host host;
+
+        public ListOutput(Host host) { this.host = host; }
 
         public void Init(IGlobalSettings settings, ISkinManager skins, IListOutputParent parent, bool flag)
         {
@@ -170,11 +174,19 @@ namespace SidebarHost
             return new tagRECT { left = r.Left, top = r.Top, right = r.Right, bottom = r.Bottom };
         }
 
+        /// <summary>The row at a point in screen coordinates.</summary>
         public IListRow GetRowFromPoint(tagPOINT pt)
         {
+            Point client = PointToClient(new Point(pt.x, pt.y));
             foreach (ListRow row in Rows)
-                if (RowBounds(row).Contains(pt.x, pt.y)) return row;
+                if (RowBounds(row).Contains(client)) return row;
             return null;
+        }
+
+        ListRow RowAt(Point client)
+        {
+            Point screen = PointToScreen(client);
+            return (ListRow)GetRowFromPoint(new tagPOINT { x = screen.X, y = screen.Y });
         }
 
         public void TakeoverDetails(IDetailsWnd details, IListRow row) { this.details = details; }
@@ -200,21 +212,23 @@ namespace SidebarHost
         protected override void OnMouseClick(MouseEventArgs e)
         {
             base.OnMouseClick(e);
-            ListRow row = (ListRow)GetRowFromPoint(new tagPOINT { x = e.X, y = e.Y });
+            ListRow row = RowAt(e.Location);
             if (e.Button == MouseButtons.Left && row != null) parent.OnClick(this, row, false);
+            PanelSite site = host.Panels.Find(p => p.Window != null && p.Window.Contains(this));
+            if (e.Button == MouseButtons.Right && site != null) site.Menu(PointToScreen(e.Location)).Show(this, e.Location);
         }
 
         protected override void OnMouseDoubleClick(MouseEventArgs e)
         {
             base.OnMouseDoubleClick(e);
-            ListRow row = (ListRow)GetRowFromPoint(new tagPOINT { x = e.X, y = e.Y });
+            ListRow row = RowAt(e.Location);
             if (row != null) parent.OnClick(this, row, true);
         }
 
         protected override void OnMouseMove(MouseEventArgs e)
         {
             base.OnMouseMove(e);
-            Hover((ListRow)GetRowFromPoint(new tagPOINT { x = e.X, y = e.Y }));
+            Hover(RowAt(e.Location));
         }
 
         protected override void OnMouseLeave(EventArgs e)
@@ -420,8 +434,32 @@ namespace SidebarHost
         {
             Match image = Regex.Match(html, "<img[^>]*src=\"([^\"]*)\"", RegexOptions.IgnoreCase);
             if (image.Success)
-                using (Image file = Image.FromFile(image.Groups[1].Value)) Picture.Image = new Bitmap(file);
+                using (Stream file = new MemoryStream(ReadLiteral(image.Groups[1].Value)))
+                using (Image picture = Image.FromStream(file)) Picture.Image = new Bitmap(picture);
             Body.Text = Regex.Replace(html, "<[^>]*>", "").Trim();
+        }
+
+        [System.Runtime.InteropServices.DllImport("libc", EntryPoint = "open")]
+        static extern int Open(string path, int flags);
+        [System.Runtime.InteropServices.DllImport("libc", EntryPoint = "read")]
+        static extern IntPtr Read(int fd, byte[] buffer, IntPtr count);
+        [System.Runtime.InteropServices.DllImport("libc", EntryPoint = "close")]
+        static extern int CloseFile(int fd);
+
+        /// <summary>
+        /// The file at exactly this path: a plug-in saves images through GDI+, which takes the path
+        /// as written, while managed IO under MONO_IOMAP would turn its backslashes into folders.
+        /// </summary>
+        static byte[] ReadLiteral(string path)
+        {
+            int fd = Open(path, 0);
+            if (fd < 0) throw new FileNotFoundException(path);
+            MemoryStream bytes = new MemoryStream();
+            byte[] buffer = new byte[65536];
+            long n;
+            while ((n = (long)Read(fd, buffer, (IntPtr)buffer.Length)) > 0) bytes.Write(buffer, 0, (int)n);
+            CloseFile(fd);
+            return bytes.ToArray();
         }
     }
 }

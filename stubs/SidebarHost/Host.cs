@@ -37,6 +37,10 @@ namespace SidebarHost
         public Host(string settingsPath)
         {
             SettingsPath = Path.GetFullPath(settingsPath);
+            // The host's own application-data folder, named as the host names itself (its interop
+            // namespace in words); plug-ins keep files there.
+            Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData),
+                System.Text.RegularExpressions.Regex.Replace(typeof(ISidebar).Namespace, "(?<=[a-z])(?=[A-Z])", " ")));
             Factory = new ControlFactory(this);
             if (File.Exists(SettingsPath)) Document.Load(SettingsPath);
             else Document.AppendChild(Document.CreateElement("sidebar"));
@@ -205,7 +209,7 @@ namespace SidebarHost
             CaptionLabel.BackColor = SystemColors.ControlDark;
             CaptionLabel.ForeColor = Color.White;
             CaptionLabel.SetBounds(0, 0, 220, 18);
-            CaptionLabel.MouseUp += delegate(object sender, MouseEventArgs e) { if (e.Button == MouseButtons.Right) Menu(e.Location).Show(CaptionLabel, e.Location); };
+            CaptionLabel.MouseUp += delegate(object sender, MouseEventArgs e) { if (e.Button == MouseButtons.Right) Menu(CaptionLabel.PointToScreen(e.Location)).Show(CaptionLabel, e.Location); };
             Controls.Add(CaptionLabel);
             Controls.Add(Holder);
         }
@@ -229,7 +233,7 @@ namespace SidebarHost
             return CaptionLabel.Height + fit;
         }
 
-        /// <summary>The panel's own items, then the host's.</summary>
+        /// <summary>The panel's own items for a right-click at location (screen coordinates), then the host's.</summary>
         public ContextMenuStrip Menu(Point location)
         {
             ContextMenuStrip menu = new ContextMenuStrip();

@@ -2,7 +2,9 @@
  * Built into bin/lib<dll>.so; each function does the X11 or Linux equivalent, or returns what
  * Windows returns on failure. A window handle (HWND) here is an X11 window id, as Mono's
  * Control.Handle is. Window ids fit in 32 bits, so handles are taken as unsigned int whether the
- * caller passes an int or an IntPtr. Nothing here ends the session or acts on the machine. */
+ * caller passes an int or an IntPtr. Nothing here ends the session or acts on the machine.
+ * Linked with -Bsymbolic: Mono's own libMonoSupportW exports some of the same names (SendMessageA,
+ * SetWindowPos, ...), and calls inside this library must reach its own functions. */
 #include <X11/Xlib.h>
 #include <X11/Xutil.h>
 #include <dirent.h>

@@ -16,8 +16,15 @@ namespace PluginTests
             return Path.Combine(Path.GetTempPath(), "sidebar-" + Guid.NewGuid().ToString("N") + ".xml");
         }
 
+        /// <summary>Windows an earlier test's plug-ins left open go, as when the program ends.</summary>
+        public static void CloseLeftovers()
+        {
+            foreach (Form form in new System.Collections.ArrayList(Application.OpenForms)) form.Dispose();
+        }
+
         public static Host Start(string settings, params Type[] plugins)
         {
+            CloseLeftovers();
             Host host = new Host(settings);
             foreach (Type plugin in plugins) host.LoadPlugin(plugin.Assembly.Location);
             host.Window.Show();
@@ -98,10 +105,10 @@ namespace PluginTests
                 .Invoke(control, new object[] { args });
         }
 
-        /// <summary>Right-click on the panel's caption, then the menu item named text.</summary>
-        public static void Choose(PanelSite site, string text)
+        /// <summary>Right-click on the panel's caption (or at a point on the screen), then the menu item named text.</summary>
+        public static void Choose(PanelSite site, string text, System.Drawing.Point at = default(System.Drawing.Point))
         {
-            foreach (ToolStripItem item in site.Menu(System.Drawing.Point.Empty).Items)
+            foreach (ToolStripItem item in site.Menu(at).Items)
                 if (item.Text == text) { item.PerformClick(); return; }
             Assert.Fail("no menu item " + text);
         }
