@@ -533,7 +533,7 @@ Partial Public Class Panel
             m_bShowSuspend = False
 
             ' Must equal the number of show flags set to True just above.
-            m_intNumButtonsVisible = 4
+            m_intNumButtonsVisible = 3
         End If
     End Sub
 

@@ -48,7 +48,7 @@ Public Class Panel
         Me.m_sidebar = Sidebar
         Me.m_panelParent = parent
         Me.m_panelCookie = cookie
-        Me.m_panelConfig = CType(panelConfig, IPanelConfig)
+        Me.m_panelConfig = config
 
         m_panelParent.SetCaption(Me.m_panelCookie, "System UpTime")
 

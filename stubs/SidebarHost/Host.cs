@@ -3,6 +3,7 @@
 // context menus and Properties, and keeps their settings in settings.xml (../shared/DESIGN.md).
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
 using System.Drawing;
 using System.IO;
 using System.Reflection;
@@ -53,6 +54,25 @@ namespace SidebarHost
             Window.FormClosing += delegate { Close(); };
             timer.Interval = 1000;
             timer.Tick += delegate { Tick(); };
+            UpdateUpTime();
+        }
+
+        /// <summary>
+        /// Windows' "System Up Time" performance counter, which Mono lacks: a custom category of
+        /// this process whose counter holds the seconds from /proc/uptime.
+        /// </summary>
+        void UpdateUpTime()
+        {
+            const string category = "System", counter = "System Up Time";
+            if (!PerformanceCounterCategory.Exists(category))
+            {
+                CounterCreationDataCollection counters = new CounterCreationDataCollection();
+                counters.Add(new CounterCreationData(counter, "", PerformanceCounterType.NumberOfItems64));
+                PerformanceCounterCategory.Create(category, "", PerformanceCounterCategoryType.SingleInstance, counters);
+            }
+            string seconds = File.ReadAllText("/proc/uptime").Split(' ')[0];
+            using (PerformanceCounter upTime = new PerformanceCounter(category, counter, false))
+                upTime.RawValue = (long)double.Parse(seconds, System.Globalization.CultureInfo.InvariantCulture);
         }
 
         /// <summary>Creates and loads every IPlugin of the assembly at path.</summary>
@@ -124,6 +144,7 @@ namespace SidebarHost
         public void Tick()
         {
             ticks++;
+            UpdateUpTime();
             foreach (PanelSite site in Panels.ToArray()) site.Panel.Tick(ticks % 60 == 0);
             ArrangePanels();
         }

@@ -186,6 +186,13 @@ unsigned long SendMessageA(HWND w, unsigned int msg, unsigned int wparam, unsign
 }
 unsigned long SendMessage(HWND w, unsigned int msg, unsigned int wparam, unsigned long lparam) { return SendMessageA(w, msg, wparam, lparam); }
 
+/* Locking the workstation is only reported, never done. */
+long LockWorkStation(void)
+{
+    fprintf(stderr, "LockWorkStation requested; not carried out\n");
+    return 1;
+}
+
 /* ---------------- kernel32 ---------------- */
 
 typedef struct {

@@ -87,10 +87,10 @@ namespace PluginTests
             return field == null ? "" : (string)field.GetValue(control);
         }
 
-        /// <summary>Clicks the button whose text is text (an ampersand aside).</summary>
+        /// <summary>Clicks the button whose text (an ampersand aside) or name is text.</summary>
         public static void Click(Control root, string text)
         {
-            Button button = Find<Button>(root, b => b.Text.Replace("&", "") == text);
+            Button button = Find<Button>(root, b => b.Text.Replace("&", "") == text || b.Name == text);
             Assert.NotNull(button);
             button.PerformClick();
         }
@@ -101,7 +101,7 @@ namespace PluginTests
         /// <summary>Raises one of the control's events (OnClick, OnMouseHover, ...) as Windows Forms does.</summary>
         public static void Raise(Control control, string method, EventArgs args)
         {
-            typeof(Control).GetMethod(method, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+            control.GetType().GetMethod(method, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
                 .Invoke(control, new object[] { args });
         }
 
@@ -122,6 +122,11 @@ namespace PluginTests
                 if (found != null) return found;
             }
             return null;
+        }
+
+        public static T Named<T>(Control root, string name) where T : Control
+        {
+            return Find<T>(root, c => c.Name == name);
         }
 
         public static T Find<T>(Control root) where T : Control
