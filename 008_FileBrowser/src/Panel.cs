@@ -99,6 +99,7 @@ namespace FileBrowser
 			// 
 			// cmnuItemLargeIcons
 			// 
+			this.cmnuItemLargeIcons.Checked = true;
 			this.cmnuItemLargeIcons.Index = 0;
 			this.cmnuItemLargeIcons.RadioCheck = true;
 			this.cmnuItemLargeIcons.Text = "Large Icons";
@@ -120,7 +121,6 @@ namespace FileBrowser
 			// 
 			// cmnuItemDetails
 			// 
-			this.cmnuItemDetails.Checked = true;
 			this.cmnuItemDetails.Index = 3;
 			this.cmnuItemDetails.RadioCheck = true;
 			this.cmnuItemDetails.Text = "Details";
@@ -375,6 +375,8 @@ namespace FileBrowser
 						MenuItem TempItem = new MenuItem(folderNode.GetAttribute("displayName"),new System.EventHandler(this.cmnuFavoritesItems_Click));
 						cmnuFavorites.MenuItems.Add(i,TempItem);
 					}
+					// The saved folder was set before the favourites were known.
+					fileViewer_E_FolderChanged(fileViewer.P_CurrentFolder);
 				}
 				catch
 				{

@@ -8,11 +8,18 @@
 #include <X11/Xlib.h>
 #include <X11/Xutil.h>
 #include <dirent.h>
+#include <errno.h>
+#include <fcntl.h>
 #include <ifaddrs.h>
+#include <limits.h>
 #include <net/if.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
+#include <sys/stat.h>
+#include <sys/statfs.h>
+#include <sys/statvfs.h>
+#include <unistd.h>
 
 typedef unsigned int HWND;
 
@@ -241,6 +248,233 @@ int GetSystemPowerStatus(SYSTEM_POWER_STATUS *sps)
     closedir(d);
     return 1;
 }
+
+/* Paths may come with Windows' backslashes; here they are slashes. */
+static void unix_path(const char *in, char *out, size_t size)
+{
+    snprintf(out, size, "%s", in ? in : "");
+    for (char *c = out; *c; c++) if (*c == '\\') *c = '/';
+}
+
+/* DRIVE_NO_ROOT_DIR 1, FIXED 3, REMOTE 4, CDROM 5, RAMDISK 6, from the file system's type. */
+int GetDriveTypeA(const char *root)
+{
+    char path[PATH_MAX];
+    struct statfs fs;
+    unix_path(root, path, sizeof path);
+    if (!*path || statfs(path, &fs)) return 1;
+    switch ((unsigned long)fs.f_type) {
+    case 0x6969: case 0xFF534D42: case 0xFE534D42: case 0x517B: return 4; /* nfs, cifs, smb2, smb */
+    case 0x9660: case 0x15013346: return 5;                              /* iso9660, udf */
+    case 0x01021994: case 0x858458F6: return 6;                          /* tmpfs, ramfs */
+    default: return 3;
+    }
+}
+int GetDriveType(const char *root) { return GetDriveTypeA(root); }
+
+int GetDiskFreeSpaceExA(const char *dir, unsigned long long *avail, unsigned long long *total, unsigned long long *free_bytes)
+{
+    char path[PATH_MAX];
+    struct statvfs fs;
+    unix_path(dir, path, sizeof path);
+    if (statvfs(path, &fs)) return 0;
+    if (avail) *avail = (unsigned long long)fs.f_bavail * fs.f_frsize;
+    if (total) *total = (unsigned long long)fs.f_blocks * fs.f_frsize;
+    if (free_bytes) *free_bytes = (unsigned long long)fs.f_bfree * fs.f_frsize;
+    return 1;
+}
+int GetDiskFreeSpaceEx(const char *dir, unsigned long long *a, unsigned long long *t, unsigned long long *f) { return GetDiskFreeSpaceExA(dir, a, t, f); }
+
+/* Linux volumes carry no label the C library can read: an empty name, as Windows gives for an
+ * unlabelled volume. */
+int GetVolumeInformationA(const char *root, char *name, int name_size, int *serial, int *max_component,
+                          int *flags, char *fs_name, int fs_name_size)
+{
+    char path[PATH_MAX];
+    struct stat st;
+    unix_path(root, path, sizeof path);
+    if (!*path || stat(path, &st)) return 0;
+    if (name && name_size > 0) name[0] = 0;
+    if (serial) *serial = (int)st.st_dev;
+    if (max_component) *max_component = 255;
+    if (flags) *flags = 0;
+    if (fs_name && fs_name_size > 0) snprintf(fs_name, fs_name_size, "%s", "");
+    return 1;
+}
+int GetVolumeInformation(const char *r, char *n, int ns, int *s, int *m, int *f, char *fn, int fns) { return GetVolumeInformationA(r, n, ns, s, m, f, fn, fns); }
+
+/* ---------------- shell32 ---------------- */
+
+typedef struct {
+    void *hIcon;
+    int iIcon, dwAttributes;
+    char szDisplayName[260], szTypeName[80];
+} SHFILEINFO;
+
+#define SHGFI_SYSICONINDEX 0x4000
+#define FILE_ATTRIBUTE_DIRECTORY 0x10
+#define SHGFI_USEFILEATTRIBUTES 0x10
+
+/* The display and type names ("File Folder", "TXT File", "File"); no icons and no system image
+ * list here, so a request for the image list gives 0. */
+unsigned long SHGetFileInfoA(const char *file, int attributes, SHFILEINFO *info, int size, int flags)
+{
+    char path[PATH_MAX];
+    struct stat st;
+    (void)size;
+    if (flags & SHGFI_SYSICONINDEX) return 0;
+    unix_path(file, path, sizeof path);
+    int directory = (flags & SHGFI_USEFILEATTRIBUTES) ? (attributes & FILE_ATTRIBUTE_DIRECTORY) != 0
+                                                     : (!stat(path, &st) && S_ISDIR(st.st_mode));
+    if (!(flags & SHGFI_USEFILEATTRIBUTES) && stat(path, &st)) return 0;
+    const char *base = strrchr(path, '/');
+    base = base && base[1] ? base + 1 : path;
+    memset(info, 0, sizeof *info);
+    snprintf(info->szDisplayName, sizeof info->szDisplayName, "%s", base);
+    const char *dot = strrchr(base, '.');
+    if (directory) snprintf(info->szTypeName, sizeof info->szTypeName, "File Folder");
+    else if (dot && dot != base && dot[1]) {
+        int n = snprintf(info->szTypeName, sizeof info->szTypeName, "%s File", dot + 1);
+        for (int i = 0; i < n - 5; i++) if (info->szTypeName[i] >= 'a' && info->szTypeName[i] <= 'z') info->szTypeName[i] -= 32;
+    } else snprintf(info->szTypeName, sizeof info->szTypeName, "File");
+    return 1;
+}
+unsigned long SHGetFileInfo(const char *f, int a, SHFILEINFO *i, int s, int fl) { return SHGetFileInfoA(f, a, i, s, fl); }
+
+/* No shell here: no desktop folder to give (E_FAIL), as Windows answers without one. */
+int SHGetDesktopFolder(void **folder)
+{
+    if (folder) *folder = NULL;
+    return (int)0x80004005;
+}
+
+/* The layout 005 declares: hwnd, wFunc, pFrom, pTo, fFlags, fAnyOperationsAborted,
+ * hNameMappings, lpszProgressTitle; pFrom and pTo are lists ended by two zeros. */
+typedef struct {
+    unsigned long hwnd;
+    int wFunc;
+    const char *pFrom, *pTo;
+    int fFlags, fAnyOperationsAborted, hNameMappings;
+    const char *lpszProgressTitle;
+} SHFILEOPSTRUCT;
+
+#define FO_MOVE 1
+#define FO_COPY 2
+#define FO_DELETE 3
+#define FO_RENAME 4
+
+static int copy_path(const char *from, const char *to);
+
+static int copy_file(const char *from, const char *to, mode_t mode)
+{
+    char buffer[65536];
+    ssize_t n;
+    int in = open(from, O_RDONLY), out;
+    if (in < 0) return -1;
+    out = open(to, O_WRONLY | O_CREAT | O_TRUNC, mode & 0777);
+    if (out < 0) { close(in); return -1; }
+    while ((n = read(in, buffer, sizeof buffer)) > 0)
+        if (write(out, buffer, n) != n) { n = -1; break; }
+    close(in);
+    return close(out) || n < 0 ? -1 : 0;
+}
+
+static int copy_path(const char *from, const char *to)
+{
+    struct stat st;
+    if (lstat(from, &st)) return -1;
+    if (S_ISLNK(st.st_mode)) {
+        char target[PATH_MAX];
+        ssize_t n = readlink(from, target, sizeof target - 1);
+        if (n < 0) return -1;
+        target[n] = 0;
+        return symlink(target, to);
+    }
+    if (!S_ISDIR(st.st_mode)) return copy_file(from, to, st.st_mode);
+    if (mkdir(to, st.st_mode & 0777) && errno != EEXIST) return -1;
+    DIR *d = opendir(from);
+    struct dirent *e;
+    int result = 0;
+    if (!d) return -1;
+    while ((e = readdir(d)) && !result) {
+        char a[PATH_MAX], b[PATH_MAX];
+        if (!strcmp(e->d_name, ".") || !strcmp(e->d_name, "..")) continue;
+        snprintf(a, sizeof a, "%s/%s", from, e->d_name);
+        snprintf(b, sizeof b, "%s/%s", to, e->d_name);
+        result = copy_path(a, b);
+    }
+    closedir(d);
+    return result;
+}
+
+static int remove_path(const char *path)
+{
+    struct stat st;
+    if (lstat(path, &st)) return -1;
+    if (S_ISDIR(st.st_mode)) {
+        DIR *d = opendir(path);
+        struct dirent *e;
+        if (!d) return -1;
+        while ((e = readdir(d))) {
+            char a[PATH_MAX];
+            if (!strcmp(e->d_name, ".") || !strcmp(e->d_name, "..")) continue;
+            snprintf(a, sizeof a, "%s/%s", path, e->d_name);
+            if (remove_path(a)) { closedir(d); return -1; }
+        }
+        closedir(d);
+        return rmdir(path);
+    }
+    return unlink(path);
+}
+
+/* Copy, move, delete or rename each source; copies and moves go into pTo when it is a folder,
+ * else to pTo itself. There is no recycle bin: a delete deletes. Returns 0 when all succeed. */
+int SHFileOperationA(SHFILEOPSTRUCT *op)
+{
+    char to_dir[PATH_MAX];
+    struct stat st;
+    int failed = 0;
+    unix_path(op->pTo, to_dir, sizeof to_dir);
+    int into = !stat(to_dir, &st) && S_ISDIR(st.st_mode);
+    for (const char *item = op->pFrom; item && *item; item += strlen(item) + 1) {
+        char from[PATH_MAX], to[PATH_MAX];
+        unix_path(item, from, sizeof from);
+        const char *base = strrchr(from, '/');
+        base = base ? base + 1 : from;
+        if (into && op->wFunc != FO_RENAME) snprintf(to, sizeof to, "%s/%s", to_dir, base);
+        else snprintf(to, sizeof to, "%s", to_dir);
+        switch (op->wFunc) {
+        case FO_COPY: failed |= strcmp(from, to) ? copy_path(from, to) != 0 : 1; break;
+        case FO_MOVE:
+        case FO_RENAME:
+            if (rename(from, to)) failed |= errno != EXDEV || copy_path(from, to) || remove_path(from);
+            break;
+        case FO_DELETE: failed |= remove_path(from) != 0; break;
+        default: failed = 1;
+        }
+    }
+    op->fAnyOperationsAborted = 0;
+    return failed ? 0x7C : 0; /* DE_INVALIDFILES */
+}
+int SHFileOperation(SHFILEOPSTRUCT *op) { return SHFileOperationA(op); }
+
+/* ---------------- user32: beeps, the native clipboard, menus ---------------- */
+
+int MessageBeep(int type)
+{
+    (void)type;
+    Display *d = display();
+    if (d) { XBell(d, 0); XFlush(d); }
+    return 1;
+}
+
+/* The native clipboard is the program's own; it holds what was last set. */
+static unsigned long clipboard_data;
+static int clipboard_format;
+int OpenClipboard(unsigned long hwnd) { (void)hwnd; return 1; }
+int EmptyClipboard(void) { clipboard_data = 0; clipboard_format = 0; return 1; }
+unsigned long SetClipboardData(int format, unsigned long data) { clipboard_format = format; clipboard_data = data; return data; }
+int CloseClipboard(void) { return 1; }
 
 /* ---------------- wininet ---------------- */
 

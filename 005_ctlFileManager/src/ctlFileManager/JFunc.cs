@@ -193,7 +193,7 @@ namespace ctlFileManager
             df.fWide = 0;
 
             Marshal.StructureToPtr(df, hGlobal, true);
-            IntPtr strPtr = new IntPtr(hGlobal.ToInt32() + Marshal.SizeOf(df));
+            IntPtr strPtr = new IntPtr(hGlobal.ToInt64() + Marshal.SizeOf(df));
             Marshal.Copy(clipbuffer, 0, strPtr, intLen);
 
             if (!OpenClipboard(IntPtr.Zero))
@@ -287,7 +287,7 @@ namespace ctlFileManager
                             break;
                         default:
                             dblReturn = dblSizeInBytes;
-                            strSuffix = " bytes";
+                            strSuffix = " TB";
                             strFormat = "F1";
                             break;
                     }

@@ -1,4 +1,5 @@
 using System;
+using static ctlFileManager.ctlFileManager;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using System.IO;
@@ -104,7 +105,10 @@ namespace ctlFileManager
                     break;
                 case gconstTYPE:
                     //Type is always Folder File, so just sort alphabetically.
-                    SortDirsAlphaDescend(ref jfd, 0, al.Count - 1);
+                    if (intSortOrder == gconstASCEND)
+                        SortDirsAlphaAscend(ref jfd, 0, al.Count - 1);
+                    else
+                        SortDirsAlphaDescend(ref jfd, 0, al.Count - 1);
                     break;
                 case gconstDATE:
                     if (intSortOrder == gconstASCEND)

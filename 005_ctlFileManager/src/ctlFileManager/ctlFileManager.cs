@@ -1315,9 +1315,10 @@ namespace ctlFileManager
                 }
             }
             // Each child is filled one level deeper so that it shows an expand mark when it has
-            // subfolders.
+            // subfolders, unless it has its children already.
             foreach (TreeNode tn in tnStartNode.Nodes)
-                PGetSubDirectoryNodes(tn);
+                if (tn.Nodes.Count == 0)
+                    PGetSubDirectoryNodes(tn);
             return (true);
         }
         private void PRefreshListView()
