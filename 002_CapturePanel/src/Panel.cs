@@ -610,19 +610,21 @@ namespace CapturePanel
 					break;
 				// After the first step, a match counts only once the counter reaches
 				// info.Occurrence. Until then, i-- repeats the same step under the same parent,
-				// searching after the last match. The counter is shared by all steps and is never
-				// reset between them.
+				// searching after the last match. Each step starts its count and its search anew.
 				if(i > 0 && occurrence < info.Occurrence)
 				{
 					prevHWnd = hWnd;
 					hWnd = tempHWnd;
 					occurrence++;
 					i--;
-					if(occurrence + 1 == info.Occurrence)
-						prevHWnd = IntPtr.Zero;
 				}
-				else if(i == 0)
-					capturedWindowAncestor = hWnd;
+				else
+				{
+					if(i == 0)
+						capturedWindowAncestor = hWnd;
+					occurrence = 1;
+					prevHWnd = IntPtr.Zero;
+				}
 			}
 			return hWnd;
 		}

@@ -37,6 +37,7 @@ namespace CapturePanel
 		/// </summary>
 		public const int GW_HWNDNEXT = 2;
 		public const int GW_HWNDPREV = 3;
+		public const uint GA_ROOT = 2;
 			
 		/// <summary>
 		/// The field order must match the native RECT, which the API fills in directly.

@@ -166,14 +166,18 @@ namespace SidebarHost
 
         bool closed;
 
-        /// <summary>Saves, then closes every panel and unloads every plug-in.</summary>
+        /// <summary>Saves, then closes every panel (destroying its window) and unloads every plug-in.</summary>
         public void Close()
         {
             if (closed) return;
             closed = true;
             timer.Stop();
             Save();
-            foreach (PanelSite site in Panels) site.Panel.Close();
+            foreach (PanelSite site in Panels)
+            {
+                site.Panel.Close();
+                if (site.Window != null) site.Window.Dispose(); // the panel's window goes with the host's
+            }
             foreach (IPlugin plugin in Plugins) plugin.Unload();
         }
 

@@ -7,6 +7,8 @@
  * SetWindowPos, ...), and calls inside this library must reach its own functions. */
 #include <X11/Xlib.h>
 #include <X11/Xutil.h>
+#include <X11/Xatom.h>
+#include <X11/extensions/XRes.h>
 #include <dirent.h>
 #include <errno.h>
 #include <fcntl.h>
@@ -60,6 +62,7 @@ unsigned long SetParent(HWND child, HWND parent)
 }
 
 typedef struct { int left, top, right, bottom; } RECT;
+typedef struct { int x, y; } POINT;
 
 static int window_class(Display *d, Window w, char *buf, int size)
 {
@@ -192,6 +195,345 @@ unsigned long SendMessageA(HWND w, unsigned int msg, unsigned int wparam, unsign
     return 0;
 }
 unsigned long SendMessage(HWND w, unsigned int msg, unsigned int wparam, unsigned long lparam) { return SendMessageA(w, msg, wparam, lparam); }
+
+/* The children of w (the top-level windows for 0), topmost first as Windows lists them. */
+static Window *children_of(Display *d, Window w, unsigned int *n)
+{
+    Window root, parent, *list = NULL;
+    if (!XQueryTree(d, w ? w : DefaultRootWindow(d), &root, &parent, &list, n)) { *n = 0; return NULL; }
+    for (unsigned int i = 0; i < *n / 2; i++) { Window t = list[i]; list[i] = list[*n - 1 - i]; list[*n - 1 - i] = t; }
+    return list;
+}
+
+/* Class and title match; NULL matches any, "" matches an untitled window. */
+static int child_matches(Display *d, Window w, const char *cls, const char *title)
+{
+    char buf[512];
+    if (cls && *cls && (!window_class(d, w, buf, sizeof buf) || strcmp(buf, cls))) return 0;
+    if (title) { window_text(d, w, buf, sizeof buf); if (strcmp(buf, title)) return 0; }
+    return 1;
+}
+
+unsigned long FindWindowExA(HWND parent, HWND after, const char *cls, const char *title)
+{
+    Display *d = display();
+    unsigned int n, i = 0;
+    Window found = 0;
+    if (!d) return 0;
+    begin();
+    Window *list = children_of(d, parent, &n);
+    if (after) while (i < n && list[i] != after) i++, (void)0;
+    for (i = after ? i + 1 : 0; i < n && !found; i++)
+        if (child_matches(d, list[i], cls, title)) found = list[i];
+    if (list) XFree(list);
+    end(d);
+    return found;
+}
+unsigned long FindWindowEx(HWND p, HWND a, const char *c, const char *t) { return FindWindowExA(p, a, c, t); }
+
+int GetClassNameA(HWND w, char *buf, int size)
+{
+    Display *d = display();
+    if (!d || size <= 0) return 0;
+    begin();
+    int ok = window_class(d, w, buf, size);
+    end(d);
+    if (!ok) buf[0] = 0;
+    return (int)strlen(buf);
+}
+int GetClassName(HWND w, char *b, int s) { return GetClassNameA(w, b, s); }
+
+int GetWindowTextA(HWND w, char *buf, int size)
+{
+    Display *d = display();
+    char text[1024];
+    if (!d || size <= 0) return 0;
+    begin();
+    window_text(d, w, text, sizeof text);
+    end(d);
+    snprintf(buf, size, "%s", text);
+    return (int)strlen(buf);
+}
+int GetWindowText(HWND w, char *b, int s) { return GetWindowTextA(w, b, s); }
+int GetWindowTextLengthA(HWND w) { char text[1024]; return GetWindowTextA(w, text, sizeof text); }
+int GetWindowTextLength(HWND w) { return GetWindowTextLengthA(w); }
+
+unsigned long GetParent(HWND w)
+{
+    Display *d = display();
+    if (!d) return 0;
+    begin();
+    Window parent = parent_of(d, w);
+    end(d);
+    return parent;
+}
+
+/* GA_PARENT 1, GA_ROOT 2, GA_ROOTOWNER 3: the window's top-level ancestor for the last two. */
+unsigned long GetAncestor(HWND w, unsigned int flags)
+{
+    Display *d = display();
+    if (!d || !w) return 0;
+    begin();
+    Window top = w, parent;
+    if (flags == 1) top = parent_of(d, w);
+    else while ((parent = parent_of(d, top))) top = parent;
+    end(d);
+    return top;
+}
+
+/* GW_HWNDNEXT 2 (below), GW_HWNDPREV 3 (above), GW_CHILD 5 (topmost child). */
+unsigned long GetWindow(HWND w, unsigned int cmd)
+{
+    Display *d = display();
+    unsigned int n, i;
+    Window found = 0;
+    if (!d || !w) return 0;
+    begin();
+    Window *list = children_of(d, cmd == 5 ? w : parent_of(d, w), &n);
+    if (cmd == 5) found = n ? list[0] : 0;
+    else for (i = 0; i < n; i++)
+        if (list[i] == w) { found = cmd == 2 ? (i + 1 < n ? list[i + 1] : 0) : cmd == 3 ? (i ? list[i - 1] : 0) : 0; break; }
+    if (list) XFree(list);
+    end(d);
+    return found;
+}
+
+typedef int (*EnumWindowsProc)(unsigned long hwnd, unsigned long lparam);
+
+/* Each descendant, a child before its own children; 0 from the callback stops. */
+static int enum_children(Display *d, Window parent, EnumWindowsProc proc, unsigned long lparam)
+{
+    unsigned int n;
+    int go = 1;
+    Window *list = children_of(d, parent, &n);
+    for (unsigned int i = 0; i < n && go; i++)
+        go = proc(list[i], lparam) && enum_children(d, list[i], proc, lparam);
+    if (list) XFree(list);
+    return go;
+}
+
+int EnumChildWindows(HWND parent, EnumWindowsProc proc, unsigned long lparam)
+{
+    Display *d = display();
+    if (!d) return 0;
+    begin();
+    enum_children(d, parent, proc, lparam);
+    end(d);
+    return 1;
+}
+
+int ScreenToClient(HWND w, POINT *pt)
+{
+    Display *d = display();
+    Window child;
+    int x, y;
+    if (!d) return 0;
+    begin();
+    int ok = XTranslateCoordinates(d, DefaultRootWindow(d), w, pt->x, pt->y, &x, &y, &child);
+    if (!end(d) || !ok) return 0;
+    pt->x = x;
+    pt->y = y;
+    return 1;
+}
+
+/* The deepest mapped window under the screen point. */
+unsigned long WindowFromPoint(POINT pt)
+{
+    Display *d = display();
+    Window w = DefaultRootWindow(d), child, found = 0;
+    int x, y;
+    if (!d) return 0;
+    begin();
+    while (XTranslateCoordinates(d, DefaultRootWindow(d), w, pt.x, pt.y, &x, &y, &child) && child) found = w = child;
+    end(d);
+    return found;
+}
+
+int GetCursorPos(POINT *pt)
+{
+    Display *d = display();
+    Window root, child;
+    int x, y;
+    unsigned int mask;
+    if (!d || !XQueryPointer(d, DefaultRootWindow(d), &root, &child, &pt->x, &pt->y, &x, &y, &mask)) return 0;
+    return 1;
+}
+
+int ShowWindow(HWND w, int cmd)
+{
+    Display *d = display();
+    XWindowAttributes a;
+    if (!d) return 0;
+    begin();
+    int was = XGetWindowAttributes(d, w, &a) && a.map_state != IsUnmapped;
+    if (cmd == 0) XUnmapWindow(d, w); else XMapWindow(d, w);
+    end(d);
+    return was;
+}
+
+int IsWindowVisible(HWND w)
+{
+    Display *d = display();
+    XWindowAttributes a;
+    if (!d) return 0;
+    begin();
+    int ok = XGetWindowAttributes(d, w, &a) && a.map_state == IsViewable;
+    end(d);
+    return ok;
+}
+
+/* X has no window styles: the values set are kept per window so that they read back. */
+static struct { unsigned long w; int index; unsigned int value; } styles[256];
+static int style_count;
+
+unsigned int GetWindowLongA(HWND w, int index)
+{
+    for (int i = 0; i < style_count; i++) if (styles[i].w == w && styles[i].index == index) return styles[i].value;
+    return index == -16 ? 0x10000000u : 0; /* GWL_STYLE: WS_VISIBLE */
+}
+unsigned int GetWindowLong(HWND w, int index) { return GetWindowLongA(w, index); }
+
+unsigned int SetWindowLongA(HWND w, int index, unsigned int value)
+{
+    unsigned int old = GetWindowLongA(w, index);
+    int i = 0;
+    while (i < style_count && !(styles[i].w == w && styles[i].index == index)) i++;
+    if (i == style_count && style_count < 256) style_count++;
+    if (i < 256) { styles[i].w = w; styles[i].index = index; styles[i].value = value; }
+    return old;
+}
+unsigned int SetWindowLong(HWND w, int index, unsigned int value) { return SetWindowLongA(w, index, value); }
+
+int SetForegroundWindow(HWND w)
+{
+    Display *d = display();
+    if (!d) return 0;
+    begin();
+    XRaiseWindow(d, w);
+    return end(d);
+}
+
+int LockWindowUpdate(HWND w) { (void)w; return 1; }
+unsigned long SetCapture(HWND w) { (void)w; return 0; }
+
+/* The process id from the window's _NET_WM_PID, else from the X server's record of the client
+ * that made the window (X-Resource extension); the thread id returned is the same. */
+unsigned int GetWindowThreadProcessId(HWND w, unsigned long *pid)
+{
+    Display *d = display();
+    Atom type;
+    int format;
+    unsigned long count, rest;
+    unsigned char *data = NULL;
+    unsigned int result = 0;
+    if (pid) *pid = 0;
+    if (!d) return 0;
+    begin();
+    Atom atom = XInternAtom(d, "_NET_WM_PID", True);
+    if (atom && XGetWindowProperty(d, w, atom, 0, 1, False, XA_CARDINAL, &type, &format, &count, &rest, &data) == Success && data && count) {
+        result = (unsigned int)*(unsigned long *)data;
+        if (pid) *pid = result;
+    }
+    if (data) XFree(data);
+    if (!result) {
+        XResClientIdSpec spec = { w, XRES_CLIENT_ID_PID_MASK };
+        XResClientIdValue *ids = NULL;
+        long n = 0;
+        int event, error;
+        if (XResQueryExtension(d, &event, &error) && XResQueryClientIds(d, 1, &spec, &n, &ids) == Success) {
+            for (long i = 0; i < n && !result; i++) {
+                pid_t p = XResGetClientPid(&ids[i]);
+                if (p > 0) result = (unsigned int)p;
+            }
+            XResClientIdsDestroy(n, ids);
+        }
+        if (pid) *pid = result;
+    }
+    end(d);
+    return result;
+}
+
+/* Repainting another program's window: its exposed area is cleared and it is asked to redraw. */
+static int expose(HWND w)
+{
+    Display *d = display();
+    if (!d) return 0;
+    begin();
+    XClearArea(d, w, 0, 0, 0, 0, True);
+    return end(d);
+}
+int InvalidateRect(HWND w, void *rect, int erase) { (void)rect; (void)erase; return expose(w); }
+int UpdateWindow(HWND w) { return expose(w); }
+int RedrawWindow(HWND w, void *rect, void *region, unsigned int flags) { (void)rect; (void)region; (void)flags; return expose(w); }
+
+/* ---------------- gdi32: drawing frames on a window ---------------- */
+
+typedef struct { int kind; unsigned long color; int width; } GDIOBJ; /* kind 1 pen, 2 null brush */
+typedef struct { Window w; GC gc; GDIOBJ *pen, *brush; } HDC_;
+static GDIOBJ null_brush = { 2, 0, 0 };
+
+void *GetWindowDC(HWND w)
+{
+    Display *d = display();
+    if (!d) return NULL;
+    HDC_ *dc = calloc(1, sizeof *dc);
+    XGCValues v;
+    v.subwindow_mode = IncludeInferiors;
+    dc->w = w;
+    begin();
+    dc->gc = XCreateGC(d, w, GCSubwindowMode, &v);
+    if (!end(d)) { free(dc); return NULL; }
+    return dc;
+}
+void *GetDC(HWND w) { return GetWindowDC(w); }
+
+int ReleaseDC(HWND w, HDC_ *dc)
+{
+    (void)w;
+    if (!dc) return 0;
+    begin();
+    XFreeGC(display(), dc->gc);
+    end(display());
+    free(dc);
+    return 1;
+}
+
+/* A COLORREF is 0x00BBGGRR. */
+void *CreatePen(int style, int width, unsigned int color)
+{
+    (void)style;
+    GDIOBJ *pen = calloc(1, sizeof *pen);
+    pen->kind = 1;
+    pen->width = width;
+    pen->color = ((color & 0xFF) << 16) | (color & 0xFF00) | ((color >> 16) & 0xFF);
+    return pen;
+}
+
+void *GetStockObject(int which) { return which == 5 ? &null_brush : NULL; } /* NULL_BRUSH */
+
+void *SelectObject(HDC_ *dc, GDIOBJ *obj)
+{
+    if (!dc || !obj) return NULL;
+    GDIOBJ *old;
+    if (obj->kind == 1) {
+        old = dc->pen;
+        dc->pen = obj;
+        begin();
+        XSetForeground(display(), dc->gc, obj->color);
+        XSetLineAttributes(display(), dc->gc, obj->width, LineSolid, CapButt, JoinMiter);
+        end(display());
+    } else { old = dc->brush; dc->brush = obj; }
+    return old;
+}
+
+int Rectangle(HDC_ *dc, int left, int top, int right, int bottom)
+{
+    Display *d = display();
+    if (!d || !dc) return 0;
+    begin();
+    XDrawRectangle(d, dc->w, dc->gc, left, top, right - left - 1, bottom - top - 1);
+    return end(d);
+}
 
 /* Locking the workstation is only reported, never done. */
 long LockWorkStation(void)
@@ -464,7 +806,7 @@ int MessageBeep(int type)
 {
     (void)type;
     Display *d = display();
-    if (d) { XBell(d, 0); XFlush(d); }
+    if (d) { begin(); XBell(d, 0); end(d); }
     return 1;
 }
 
