@@ -65,7 +65,7 @@ namespace PluginTests
         public void TheFinderToolFillsInTheWindowUnderTheCursorAndOkCapturesIt()
         {
             KillLogos();
-            Process logo = Process.Start("xlogo", "-geometry 120x90+40+800");
+            Process logo = Process.Start("xlogo", "-geometry 120x90+40+450");
             IntPtr window = WaitForWindow(() => FindWindow("XLogo", "xlogo"));
             Host host = Sidebar.Start(Sidebar.NewSettings(), typeof(CapturePanel.Plugin));
             SetForegroundWindow(window);
@@ -73,7 +73,7 @@ namespace PluginTests
             Sidebar.WhenShown<CapturePanel.WindowFinderDlg>(dialog =>
             {
                 Sidebar.Raise(Field<PictureBox>(dialog, "finderPicture"), "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0));
-                Cursor.Position = new Point(100, 845);
+                Cursor.Position = new Point(100, 495);
                 Sidebar.Raise(dialog, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0));
                 Sidebar.Raise(dialog, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0));
                 found = string.Join("|", new[] { "txtClass", "txtCaption", "txtOccurrence", "txtProcessName" }.Select(n => Field<TextBox>(dialog, n).Text));
@@ -81,7 +81,7 @@ namespace PluginTests
                 Field<CheckBox>(dialog, "chkCloseApplication").Checked = false;
                 Sidebar.Click(dialog, "btnOK");
             });
-            IntPtr widget = CapturePanelTestsHelper.WindowAt(new Point(100, 845)); // xlogo's drawing window inside its top-level one
+            IntPtr widget = CapturePanelTestsHelper.WindowAt(new Point(100, 495)); // xlogo's drawing window inside its top-level one
             Sidebar.Choose(host.Panels[0], "Properties...");
             Assert.Equal("||1|xlogo", found); // the drawing window has no class or title of its own
             Assert.Equal(widget, Captured(host));
@@ -136,7 +136,7 @@ namespace PluginTests
         {
             Host host = Sidebar.Start(Sidebar.NewSettings(), typeof(CapturePanel.Plugin));
             // A window with three alike child windows (no class, no title): the third is occurrence 3.
-            Form other = new Form { TopMost = true, StartPosition = FormStartPosition.Manual, Location = new Point(40, 700), ClientSize = new Size(300, 100), Text = "alike" };
+            Form other = new Form { TopMost = true, StartPosition = FormStartPosition.Manual, Location = new Point(40, 600), ClientSize = new Size(300, 100), Text = "alike" };
             for (int i = 0; i < 3; i++) other.Controls.Add(new System.Windows.Forms.Panel { Bounds = new Rectangle(10 + 95 * i, 10, 85, 80), BackColor = Color.Gray });
             other.Show();
             Sidebar.Pump(300);
