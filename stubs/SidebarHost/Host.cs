@@ -45,6 +45,8 @@ namespace SidebarHost
             Factory = new ControlFactory(this);
             if (File.Exists(SettingsPath)) Document.Load(SettingsPath);
             else Document.AppendChild(Document.CreateElement("sidebar"));
+            // Windows always has the user's desktop settings key; Mono's registry starts without it.
+            Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Control Panel\\Desktop").Close();
             Window.Text = "Sidebar";
             Window.AutoScroll = true;
             Window.ClientSize = new Size(220, 400);

@@ -10,6 +10,7 @@
 #include <X11/Xatom.h>
 #include <X11/extensions/XRes.h>
 #include <dirent.h>
+#include <dlfcn.h>
 #include <errno.h>
 #include <fcntl.h>
 #include <ifaddrs.h>
@@ -60,6 +61,8 @@ unsigned long SetParent(HWND child, HWND parent)
     XMapWindow(d, child);
     return end(d) ? old : 0;
 }
+
+static void unix_path(const char *in, char *out, size_t size);
 
 typedef struct { int left, top, right, bottom; } RECT;
 typedef struct { int x, y; } POINT;
@@ -469,7 +472,8 @@ int RedrawWindow(HWND w, void *rect, void *region, unsigned int flags) { (void)r
 /* ---------------- gdi32: drawing frames on a window ---------------- */
 
 typedef struct { int kind; unsigned long color; int width; } GDIOBJ; /* kind 1 pen, 2 null brush */
-typedef struct { Window w; GC gc; GDIOBJ *pen, *brush; } HDC_;
+#define HDC_MAGIC 0x48444321
+typedef struct { int magic; Window w; GC gc; GDIOBJ *pen, *brush; } HDC_;
 static GDIOBJ null_brush = { 2, 0, 0 };
 
 void *GetWindowDC(HWND w)
@@ -479,18 +483,36 @@ void *GetWindowDC(HWND w)
     HDC_ *dc = calloc(1, sizeof *dc);
     XGCValues v;
     v.subwindow_mode = IncludeInferiors;
+    dc->magic = HDC_MAGIC;
     dc->w = w;
     begin();
     dc->gc = XCreateGC(d, w, GCSubwindowMode, &v);
     if (!end(d)) { free(dc); return NULL; }
     return dc;
 }
-void *GetDC(HWND w) { return GetWindowDC(w); }
+/* A window's (the screen's for 0) DC as Mono's Graphics.FromHdc takes it: libgdiplus reads an
+ * HDC as its own graphics object, so this is one drawing on the X window. */
+void *GetDC(HWND w)
+{
+    static int (*create)(Drawable, Display *, void **);
+    void *graphics = NULL;
+    Display *d = display();
+    if (!create) create = (int (*)(Drawable, Display *, void **))dlsym(dlopen("libgdiplus.so.0", RTLD_LAZY), "GdipCreateFromXDrawable_linux");
+    if (!d || !create || create(w ? w : DefaultRootWindow(d), d, &graphics)) return NULL;
+    return graphics;
+}
 
 int ReleaseDC(HWND w, HDC_ *dc)
 {
     (void)w;
     if (!dc) return 0;
+    if (dc->magic != HDC_MAGIC) {
+        static int (*destroy)(void *);
+        if (!destroy) destroy = (int (*)(void *))dlsym(dlopen("libgdiplus.so.0", RTLD_LAZY), "GdipDeleteGraphics");
+        if (destroy) destroy(dc);
+        XFlush(display());
+        return 1;
+    }
     begin();
     XFreeGC(display(), dc->gc);
     end(display());
@@ -532,6 +554,85 @@ int Rectangle(HDC_ *dc, int left, int top, int right, int bottom)
     if (!d || !dc) return 0;
     begin();
     XDrawRectangle(d, dc->w, dc->gc, left, top, right - left - 1, bottom - top - 1);
+    return end(d);
+}
+
+/* The destination DC comes cut to 32 bits by the caller's declaration: nothing can be drawn into
+ * it, so the copy fails as Windows' does (0). */
+int BitBlt(int dest, int x, int y, int width, int height, int src, int sx, int sy, int rop)
+{
+    (void)dest; (void)x; (void)y; (void)width; (void)height; (void)src; (void)sx; (void)sy; (void)rop;
+    return 0;
+}
+
+typedef int (*EnumTopProc)(unsigned long hwnd, unsigned long lparam);
+
+/* The top-level windows, topmost first; 0 from the callback stops. */
+int EnumWindows(EnumTopProc proc, unsigned long lparam)
+{
+    Display *d = display();
+    unsigned int n;
+    if (!d) return 0;
+    begin();
+    Window *list = children_of(d, 0, &n);
+    for (unsigned int i = 0; i < n && proc(list[i], lparam); i++) ;
+    if (list) XFree(list);
+    end(d);
+    return 1;
+}
+
+/* An uncompressed 24- or 32-bit BMP file as an X image of the screen's depth. */
+static XImage *load_bmp(Display *d, const char *path)
+{
+    FILE *f = fopen(path, "rb");
+    unsigned char header[54];
+    if (!f) return NULL;
+    if (fread(header, 1, 54, f) != 54 || header[0] != 'B' || header[1] != 'M') { fclose(f); return NULL; }
+    int offset = *(int *)(header + 10), width = *(int *)(header + 18), height = *(int *)(header + 22);
+    int bits = *(short *)(header + 28), bottom_up = height > 0;
+    if (height < 0) height = -height;
+    if ((bits != 24 && bits != 32) || width <= 0 || height <= 0 || *(int *)(header + 30) != 0) { fclose(f); return NULL; }
+    int stride = ((width * bits / 8) + 3) & ~3;
+    unsigned char *row = malloc(stride);
+    unsigned int *pixels = malloc((size_t)width * height * 4);
+    fseek(f, offset, SEEK_SET);
+    for (int r = 0; r < height; r++) {
+        if (fread(row, 1, stride, f) != (size_t)stride) break;
+        unsigned int *out = pixels + (size_t)(bottom_up ? height - 1 - r : r) * width;
+        for (int c = 0; c < width; c++) {
+            unsigned char *p = row + c * (bits / 8);
+            out[c] = (p[2] << 16) | (p[1] << 8) | p[0];
+        }
+    }
+    free(row);
+    fclose(f);
+    return XCreateImage(d, DefaultVisual(d, DefaultScreen(d)), 24, ZPixmap, 0, (char *)pixels, width, height, 32, 0);
+}
+
+/* SPI_SETDESKWALLPAPER (20): the bitmap becomes the X root window's background. The path comes
+ * as an ANSI BSTR passed by reference. */
+long SystemParametersInfoA(long action, long param, char **value, long flags)
+{
+    (void)param; (void)flags;
+    Display *d = display();
+    if (action != 20 || !d || !value) return 0;
+    char path[PATH_MAX];
+    unix_path(*value ? *value : "", path, sizeof path);
+    Window root = DefaultRootWindow(d);
+    begin();
+    if (!*path) XSetWindowBackground(d, root, BlackPixel(d, DefaultScreen(d)));
+    else {
+        XImage *image = load_bmp(d, path);
+        if (!image) { end(d); return 0; }
+        Pixmap pixmap = XCreatePixmap(d, root, image->width, image->height, DefaultDepth(d, DefaultScreen(d)));
+        GC gc = XCreateGC(d, pixmap, 0, NULL);
+        XPutImage(d, pixmap, gc, image, 0, 0, 0, 0, image->width, image->height);
+        XSetWindowBackgroundPixmap(d, root, pixmap);
+        XFreeGC(d, gc);
+        XFreePixmap(d, pixmap);
+        XDestroyImage(image);
+    }
+    XClearWindow(d, root);
     return end(d);
 }
 
