@@ -580,10 +580,10 @@ Public Class Panel
             End Select
             myDesktopHandler.setuseHighQualityScreenshots(useHighQualityScreenshots)
 
-            ' SetDesktopPictures needs showWallpaperButtons as read just above. ArrangeChildren
-            ' then lays out for the chosen mode.
-            SetDesktopPictures()
+            ' SetDesktopPictures needs showWallpaperButtons as read just above, and the boxes laid
+            ' out for the chosen mode by ArrangeChildren.
             ArrangeChildren()
+            SetDesktopPictures()
 
             ' Turning isolation off shows all windows. Turning it on reinitialises the manager and
             ' marks desktop 1 as active, with its title.
@@ -744,7 +744,7 @@ Public Class Panel
     ''' popup's hide delay restarts.
     ''' </summary>
     Private Function MouseIsOverPanel() As Boolean
-        Dim r As New Rectangle(Me.PointToScreen(Me.Location).X, Me.Location.Y, Me.Width, Me.Height)
+        Dim r As New Rectangle(Me.PointToScreen(Point.Empty), Me.Size)
         Dim p As Point = Cursor.Position
         If r.Contains(p) Then
             Return True

@@ -124,8 +124,8 @@ Partial Public Class ScreenshotPreviews
         Next
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
-
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click, Button2.Click, Button3.Click, Button4.Click
+        Me.Close()
     End Sub
 
     ''' <summary>

@@ -101,6 +101,10 @@ Public Class VirtualDesktopsManager
         isolateDesktops = IsolateDesktopsBool
         takeScreenshots = takeScreenshotsBool
         useHighQualityScreenshots = m_useHighQualityScreenshots
+        m_SizeMode1 = myMode1
+        m_SizeMode2 = myMode2
+        m_SizeMode3 = myMode3
+        m_SizeMode4 = myMode4
 
         myWallpaperChanger.setWallpaper(wallpaper1, m_SizeMode1)
 

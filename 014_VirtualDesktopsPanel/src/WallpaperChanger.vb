@@ -14,7 +14,7 @@ Public Class WallpaperChanger : Inherits System.ComponentModel.Component
     Private Const SPIF_SENDWININICHANGE As Integer = &H2
     Private Const SPIF_UPDATEINIFILE As Integer = &H1
 
-    Private Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Long, ByVal uParam As Long, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef lpvParam As String, ByVal fuWinIni As Long) As Long
+    Private Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Long, ByVal uParam As Long, ByVal lpvParam As String, ByVal fuWinIni As Long) As Long
 
 
 #End Region

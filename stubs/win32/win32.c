@@ -609,15 +609,14 @@ static XImage *load_bmp(Display *d, const char *path)
     return XCreateImage(d, DefaultVisual(d, DefaultScreen(d)), 24, ZPixmap, 0, (char *)pixels, width, height, 32, 0);
 }
 
-/* SPI_SETDESKWALLPAPER (20): the bitmap becomes the X root window's background. The path comes
- * as an ANSI BSTR passed by reference. */
-long SystemParametersInfoA(long action, long param, char **value, long flags)
+/* SPI_SETDESKWALLPAPER (20): the bitmap becomes the X root window's background. */
+long SystemParametersInfoA(long action, long param, const char *value, long flags)
 {
     (void)param; (void)flags;
     Display *d = display();
     if (action != 20 || !d || !value) return 0;
     char path[PATH_MAX];
-    unix_path(*value ? *value : "", path, sizeof path);
+    unix_path(value, path, sizeof path);
     Window root = DefaultRootWindow(d);
     begin();
     if (!*path) XSetWindowBackground(d, root, BlackPixel(d, DefaultScreen(d)));

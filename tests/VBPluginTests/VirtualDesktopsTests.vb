@@ -1,0 +1,99 @@
+Imports System.IO
+Imports System.Runtime.InteropServices
+Imports PluginTests
+Imports SidebarHost
+Imports Xunit
+
+''' <summary>Other programs' windows here are xlogo's (Debian's x11-apps).</summary>
+Public Class VirtualDesktopsTests
+
+    Private Declare Function FindWindow Lib "user32" (ByVal className As String, ByVal windowName As String) As IntPtr
+    Private Declare Function IsWindowVisible Lib "user32" (ByVal hWnd As IntPtr) As Boolean
+
+    Private Shared Function Field(Of T)(ByVal owner As Object, ByVal name As String) As T
+        Return CType(owner.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public).GetValue(owner), T)
+    End Function
+
+    Private Shared Function Picture(ByVal host As Host, ByVal n As Integer) As PictureBox
+        Return Sidebar.Named(Of PictureBox)(host.Panels(0).Window, "PictureBox" & n)
+    End Function
+
+    Private Shared Function CurrentDesktop(ByVal host As Host) As Integer
+        Return Field(Of Object)(host.Panels(0).Window, "myDesktopHandler").myCurrentDesktop
+    End Function
+
+    Private Shared Function Logo() As Process
+        For Each running As Process In Process.GetProcessesByName("xlogo")
+            running.Kill()
+            running.WaitForExit()
+        Next
+        Dim started As Process = Process.Start("xlogo", "-geometry 80x80+20+20")
+        For i As Integer = 0 To 100
+            If FindWindow("XLogo", "xlogo") <> IntPtr.Zero Then Exit For
+            Sidebar.Pump(50)
+        Next
+        Return started
+    End Function
+
+    ''' <summary>Settings with isolation on and the given titles shown or not.</summary>
+    Private Shared Function Isolated() As String
+        Dim file As String = Sidebar.NewSettings()
+        IO.File.WriteAllText(file, "<sidebar><panel class=""VirtualDesktopsPanel""><myVirtualDesktopSettings path1="""" path2="""" path3="""" path4="""" " &
+            "actualpath1="""" actualpath2="""" actualpath3="""" actualpath4="""" mode1=""Stretch"" mode2=""Stretch"" mode3=""Stretch"" mode4=""Stretch"" " &
+            "showWallpaperButtons=""False"" title1=""One"" title2=""Two"" title3=""Three"" title4=""Four"" isolate=""True"" showTitles=""False"" " &
+            "takeDesktopScreenshots=""False"" useHighQualityScreenshots=""False"" /></panel></sidebar>")
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub RegistersAndShowsTheFourDesktopsAndThePreviewButton()
+        Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
+        Assert.Equal("VirtualDesktopsPanel", host.Registered(0).PanelClass)
+        For n As Integer = 1 To 5
+            Assert.True(Picture(host, n).Visible)
+        Next
+        Assert.Equal(1, CurrentDesktop(host))
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub SwitchingDesktopsHidesAndShowsTheirWindows()
+        Dim other As Process = Logo()
+        Dim window As IntPtr = FindWindow("XLogo", "xlogo")
+        Dim host As Host = Sidebar.Start(Isolated(), GetType(VirtualDesktopsPanel.Plugin))
+        Sidebar.ClickOn(Picture(host, 2))
+        Assert.Equal(2, CurrentDesktop(host))
+        Assert.False(IsWindowVisible(window))
+        Sidebar.ClickOn(Picture(host, 1))
+        Assert.Equal(1, CurrentDesktop(host))
+        Assert.True(IsWindowVisible(window))
+
+        Sidebar.ClickOn(Picture(host, 3))
+        Assert.False(IsWindowVisible(window))
+        host.Close() ' closing shows every hidden window again
+        Assert.True(IsWindowVisible(window))
+        other.Kill()
+    End Sub
+
+    <Fact>
+    Public Sub PropertiesApplyAndTheSettingsAreSavedAndReadBack()
+        Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
+        Sidebar.WhenShown(Of VirtualDesktopsPanel.PropertiesDlg)(Sub(dialog)
+                                                                     Sidebar.Named(Of TextBox)(dialog, "txtTitle2").Text = "Work"
+                                                                     Sidebar.Named(Of ComboBox)(dialog, "cboMode2").SelectedItem = "Tile"
+                                                                     Sidebar.Named(Of CheckBox)(dialog, "chkUseThumbs").Checked = True
+                                                                     Sidebar.Click(dialog, "btnOK")
+                                                                 End Sub)
+        Sidebar.Choose(host.Panels(0), "Properties...")
+        Assert.Equal("Work", Field(Of String)(host.Panels(0).Window, "title2"))
+        host = Sidebar.Restart(host, GetType(VirtualDesktopsPanel.Plugin))
+        Dim saved As String = IO.File.ReadAllText(host.SettingsPath)
+        Assert.Contains("title2=""Work""", saved)
+        Assert.Contains("mode2=""Tile""", saved)
+        Assert.Contains("showWallpaperButtons=""True""", saved)
+        Assert.Equal("Work", Field(Of String)(host.Panels(0).Window, "title2"))
+        Assert.True(Field(Of Boolean)(host.Panels(0).Window, "showWallpaperButtons"))
+        host.Close()
+    End Sub
+
+End Class
