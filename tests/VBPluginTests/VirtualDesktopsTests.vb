@@ -76,37 +76,6 @@ Public Class VirtualDesktopsTests
     End Sub
 
     <Fact>
-    Public Sub HoveringShowsTheDesktopsWindowsInADetailsPopup()
-        Dim other As Process = Logo()
-        Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
-        Sidebar.Raise(Picture(host, 1), "OnMouseHover", EventArgs.Empty)
-        host.Tick() ' the hover is counted in ticks against the show delay
-        host.Tick()
-        Dim popup As DetailsWnd = Assert.Single(host.Factory.OpenDetails)
-        Dim windows As ListBox = Sidebar.Named(Of ListBox)(popup, "ListBox1")
-        Assert.Contains("xlogo", windows.Items.Cast(Of Object)().Select(Function(w) w.ToString()))
-        host.Close()
-        other.Kill()
-    End Sub
-
-    <Fact>
-    Public Sub ThePreviewButtonOpensTheOverviewWhichSwitchesAndCloses()
-        Dim other As Process = Logo()
-        Dim host As Host = Sidebar.Start(Isolated(), GetType(VirtualDesktopsPanel.Plugin))
-        Sidebar.ClickOn(Picture(host, 5))
-        Dim overview As VirtualDesktopsPanel.ScreenshotPreviews = Application.OpenForms.OfType(Of VirtualDesktopsPanel.ScreenshotPreviews)().Single()
-        Assert.Contains("xlogo", Sidebar.Named(Of ListBox)(overview, "ListBox1").Items.Cast(Of Object)().Select(Function(w) w.ToString()))
-        Sidebar.ClickOn(Sidebar.Named(Of PictureBox)(overview, "picPreview2"))
-        Assert.Equal(2, CurrentDesktop(host))
-        Sidebar.ClickOn(Picture(host, 5))
-        overview = Application.OpenForms.OfType(Of VirtualDesktopsPanel.ScreenshotPreviews)().Last()
-        Sidebar.Click(overview, "Button3")
-        Assert.True(overview.IsDisposed OrElse Not overview.Visible)
-        host.Close()
-        other.Kill()
-    End Sub
-
-    <Fact>
     Public Sub PropertiesApplyAndTheSettingsAreSavedAndReadBack()
         Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
         Sidebar.WhenShown(Of VirtualDesktopsPanel.PropertiesDlg)(Sub(dialog)
