@@ -61,20 +61,25 @@ namespace SidebarHost
 
         /// <summary>
         /// Windows' "System Up Time" performance counter, which Mono lacks: a custom category of
-        /// this process whose counter holds the seconds from /proc/uptime.
+        /// this process whose counter holds the seconds from /proc/uptime. Made once; each tick sets it.
         /// </summary>
+        PerformanceCounter upTime;
+
         void UpdateUpTime()
         {
-            const string category = "System", counter = "System Up Time";
-            if (!PerformanceCounterCategory.Exists(category))
+            if (upTime == null)
             {
-                CounterCreationDataCollection counters = new CounterCreationDataCollection();
-                counters.Add(new CounterCreationData(counter, "", PerformanceCounterType.NumberOfItems64));
-                PerformanceCounterCategory.Create(category, "", PerformanceCounterCategoryType.SingleInstance, counters);
+                const string category = "System", counter = "System Up Time";
+                if (!PerformanceCounterCategory.Exists(category))
+                {
+                    CounterCreationDataCollection counters = new CounterCreationDataCollection();
+                    counters.Add(new CounterCreationData(counter, "", PerformanceCounterType.NumberOfItems64));
+                    PerformanceCounterCategory.Create(category, "", PerformanceCounterCategoryType.SingleInstance, counters);
+                }
+                upTime = new PerformanceCounter(category, counter, false);
             }
             string seconds = File.ReadAllText("/proc/uptime").Split(' ')[0];
-            using (PerformanceCounter upTime = new PerformanceCounter(category, counter, false))
-                upTime.RawValue = (long)double.Parse(seconds, System.Globalization.CultureInfo.InvariantCulture);
+            upTime.RawValue = (long)double.Parse(seconds, System.Globalization.CultureInfo.InvariantCulture);
         }
 
         /// <summary>Creates and loads every IPlugin of the assembly at path.</summary>
