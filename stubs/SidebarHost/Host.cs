@@ -180,6 +180,7 @@ namespace SidebarHost
             closed = true;
             timer.Stop();
             Save();
+            Factory.HideAllDetails(); // open popups close with the host
             foreach (PanelSite site in Panels)
             {
                 site.Panel.Close();

@@ -72,6 +72,7 @@ namespace PluginTests
             string found = null;
             Sidebar.WhenShown<CapturePanel.WindowFinderDlg>(dialog =>
             {
+                dialog.Location = new Point(520, 0); // aside, off the window the finder is dropped on
                 Sidebar.Raise(Field<PictureBox>(dialog, "finderPicture"), "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0));
                 Cursor.Position = new Point(100, 495);
                 Sidebar.Raise(dialog, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0));
@@ -145,6 +146,7 @@ namespace PluginTests
             string occurrence = null;
             Sidebar.WhenShown<CapturePanel.WindowFinderDlg>(dialog =>
             {
+                dialog.Location = new Point(520, 0); // aside, off the window the finder is dropped on
                 Sidebar.Raise(Field<PictureBox>(dialog, "finderPicture"), "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0));
                 Cursor.Position = third;
                 Sidebar.Raise(dialog, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0));

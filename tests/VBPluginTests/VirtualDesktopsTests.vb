@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports PluginTests
@@ -36,11 +37,11 @@ Public Class VirtualDesktopsTests
     End Function
 
     ''' <summary>Settings with isolation on and the given titles shown or not.</summary>
-    Private Shared Function Isolated() As String
+    Private Shared Function Isolated(Optional ByVal showTitles As Boolean = False) As String
         Dim file As String = Sidebar.NewSettings()
         IO.File.WriteAllText(file, "<sidebar><panel class=""VirtualDesktopsPanel""><myVirtualDesktopSettings path1="""" path2="""" path3="""" path4="""" " &
             "actualpath1="""" actualpath2="""" actualpath3="""" actualpath4="""" mode1=""Stretch"" mode2=""Stretch"" mode3=""Stretch"" mode4=""Stretch"" " &
-            "showWallpaperButtons=""False"" title1=""One"" title2=""Two"" title3=""Three"" title4=""Four"" isolate=""True"" showTitles=""False"" " &
+            "showWallpaperButtons=""False"" title1=""One"" title2=""Two"" title3=""Three"" title4=""Four"" isolate=""True"" showTitles=""" & showTitles & """ " &
             "takeDesktopScreenshots=""False"" useHighQualityScreenshots=""False"" /></panel></sidebar>")
         Return file
     End Function
@@ -56,14 +57,29 @@ Public Class VirtualDesktopsTests
         host.Close()
     End Sub
 
+    Private Shared Function RedPixels() As Integer
+        Using screen As New Bitmap(200, 50)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(screen)
+                g.CopyFromScreen(0, 0, 0, 0, screen.Size)
+            End Using
+            For x As Integer = 0 To 199
+                For y As Integer = 0 To 49
+                    If screen.GetPixel(x, y).ToArgb() = Color.Red.ToArgb() Then RedPixels += 1
+                Next
+            Next
+        End Using
+    End Function
+
     <Fact>
     Public Sub SwitchingDesktopsHidesAndShowsTheirWindows()
         Dim other As Process = Logo()
         Dim window As IntPtr = FindWindow("XLogo", "xlogo")
-        Dim host As Host = Sidebar.Start(Isolated(), GetType(VirtualDesktopsPanel.Plugin))
+        Dim host As Host = Sidebar.Start(Isolated(True), GetType(VirtualDesktopsPanel.Plugin))
         Sidebar.ClickOn(Picture(host, 2))
         Assert.Equal(2, CurrentDesktop(host))
         Assert.False(IsWindowVisible(window))
+        Sidebar.Pump(400) ' the title is drawn in red at the screen's top left
+        Assert.True(RedPixels() > 0)
         Sidebar.ClickOn(Picture(host, 1))
         Assert.Equal(1, CurrentDesktop(host))
         Assert.True(IsWindowVisible(window))
@@ -72,6 +88,69 @@ Public Class VirtualDesktopsTests
         Assert.False(IsWindowVisible(window))
         host.Close() ' closing shows every hidden window again
         Assert.True(IsWindowVisible(window))
+        other.Kill()
+    End Sub
+
+    Private Shared Function Titles(ByVal list As ListBox) As String()
+        Return list.Items.Cast(Of Object)().Select(Function(w) w.ToString()).ToArray()
+    End Function
+
+    ''' <summary>A press on the list's item with the given title, as the user makes it.</summary>
+    Private Shared Sub PressOn(ByVal list As ListBox, ByVal title As String)
+        Dim at As Rectangle = list.GetItemRectangle(Array.IndexOf(Titles(list), title))
+        Sidebar.Raise(list, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, at.X + 2, at.Y + 2, 0))
+    End Sub
+
+    Private Shared Function Topmost() As String
+        Return New VirtualDesktopsPanel.Windows(False, False).Cast(Of Object)().First().ToString()
+    End Function
+
+    <Fact>
+    Public Sub HoveringShowsTheDesktopsWindowsAndClickingOneBringsItToTheFront()
+        Dim other As Process = Logo()
+        Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
+        Sidebar.Raise(Picture(host, 1), "OnMouseHover", EventArgs.Empty)
+        host.Tick() ' the hover is counted in ticks against the show delay
+        host.Tick()
+        Dim popup As DetailsWnd = Assert.Single(host.Factory.OpenDetails)
+        Dim windows As ListBox = Sidebar.Named(Of ListBox)(popup, "ListBox1")
+        Assert.Contains("xlogo", Titles(windows))
+        Assert.NotEqual("xlogo", Topmost())
+        PressOn(windows, "xlogo")
+        Assert.Equal("xlogo", Topmost())
+        host.Close()
+        other.Kill()
+    End Sub
+
+    <Fact>
+    Public Sub TheOverviewMovesWindowsBetweenDesktopsSwitchesAndCloses()
+        Dim other As Process = Logo()
+        Dim window As IntPtr = FindWindow("XLogo", "xlogo")
+        Dim host As Host = Sidebar.Start(Isolated(), GetType(VirtualDesktopsPanel.Plugin))
+        Sidebar.ClickOn(Picture(host, 5))
+        Dim overview As VirtualDesktopsPanel.ScreenshotPreviews = Application.OpenForms.OfType(Of VirtualDesktopsPanel.ScreenshotPreviews)().Single()
+        Dim first As ListBox = Sidebar.Named(Of ListBox)(overview, "ListBox1")
+        Dim second As ListBox = Sidebar.Named(Of ListBox)(overview, "ListBox2")
+        Assert.Contains("xlogo", Titles(first))
+        ' the drag as the list starts it: a press on the item, then its window dropped on desktop 2's list
+        PressOn(first, "xlogo")
+        Dim dragged As New DataObject("Window", first.SelectedItem)
+        Sidebar.Raise(second, "OnDragEnter", New DragEventArgs(dragged, 0, 0, 0, DragDropEffects.Move, DragDropEffects.None))
+        Sidebar.Raise(second, "OnDragDrop", New DragEventArgs(dragged, 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move))
+        Assert.DoesNotContain("xlogo", Titles(first))
+        Assert.Contains("xlogo", Titles(second))
+
+        Sidebar.ClickOn(Sidebar.Named(Of PictureBox)(overview, "picPreview2"))
+        Assert.Equal(2, CurrentDesktop(host))
+        Assert.True(IsWindowVisible(window))
+        Sidebar.ClickOn(Picture(host, 1))
+        Assert.False(IsWindowVisible(window))
+
+        Sidebar.ClickOn(Picture(host, 5))
+        overview = Application.OpenForms.OfType(Of VirtualDesktopsPanel.ScreenshotPreviews)().Last()
+        Sidebar.Click(overview, "Button3")
+        Assert.True(overview.IsDisposed OrElse Not overview.Visible)
+        host.Close()
         other.Kill()
     End Sub
 
