@@ -40,7 +40,7 @@ Public Class VirtualDesktopsTests
     Private Shared Function Isolated(Optional ByVal showTitles As Boolean = False) As String
         Dim file As String = Sidebar.NewSettings()
         IO.File.WriteAllText(file, "<sidebar><panel class=""VirtualDesktopsPanel""><myVirtualDesktopSettings path1="""" path2="""" path3="""" path4="""" " &
-            "actualpath1="""" actualpath2="""" actualpath3="""" actualpath4="""" mode1=""Stretch"" mode2=""Stretch"" mode3=""Stretch"" mode4=""Stretch"" " &
+            "actualpath1="""" actualpath2="""" actualpath3="""" actualpath4="""" mode1=""Stretch"" mode2=""Tile"" mode3=""Stretch"" mode4=""Stretch"" " &
             "showWallpaperButtons=""False"" title1=""One"" title2=""Two"" title3=""Three"" title4=""Four"" isolate=""True"" showTitles=""" & showTitles & """ " &
             "takeDesktopScreenshots=""False"" useHighQualityScreenshots=""False"" /></panel></sidebar>")
         Return file
@@ -77,6 +77,7 @@ Public Class VirtualDesktopsTests
         Dim host As Host = Sidebar.Start(Isolated(True), GetType(VirtualDesktopsPanel.Plugin))
         Sidebar.ClickOn(Picture(host, 2))
         Assert.Equal(2, CurrentDesktop(host))
+        Assert.Equal("1", Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Control Panel\Desktop").GetValue("TileWallpaper")) ' its positioning mode
         Assert.False(IsWindowVisible(window))
         Sidebar.Pump(400) ' the title is drawn in red at the screen's top left
         Assert.True(RedPixels() > 0)
@@ -109,15 +110,24 @@ Public Class VirtualDesktopsTests
     Public Sub HoveringShowsTheDesktopsWindowsAndClickingOneBringsItToTheFront()
         Dim other As Process = Logo()
         Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
-        Sidebar.Raise(Picture(host, 1), "OnMouseHover", EventArgs.Empty)
-        host.Tick() ' the hover is counted in ticks against the show delay
-        host.Tick()
+        Dim panel As Control = host.Panels(0).Window
+        Cursor.Position = panel.PointToScreen(New Drawing.Point(panel.Width \ 2, panel.Height - 3)) ' resting on the panel
+        For i As Integer = 0 To 60
+            If host.Factory.OpenDetails.Count > 0 Then Exit For
+            Sidebar.Pump(100) ' the hover is counted in the host's ticks against the show delay
+        Next
         Dim popup As DetailsWnd = Assert.Single(host.Factory.OpenDetails)
         Dim windows As ListBox = Sidebar.Named(Of ListBox)(popup, "ListBox1")
         Assert.Contains("xlogo", Titles(windows))
         Assert.NotEqual("xlogo", Topmost())
         PressOn(windows, "xlogo")
         Assert.Equal("xlogo", Topmost())
+
+        Sidebar.Pump(2600) ' past the hide delay (1000) and the fade, the cursor still on the panel
+        Assert.Single(host.Factory.OpenDetails)
+        Cursor.Position = New Drawing.Point(1000, 740)
+        Sidebar.Pump(2600) ' the hide delay, then the fade
+        Assert.Empty(host.Factory.OpenDetails)
         host.Close()
         other.Kill()
     End Sub
@@ -156,8 +166,17 @@ Public Class VirtualDesktopsTests
 
     <Fact>
     Public Sub PropertiesApplyAndTheSettingsAreSavedAndReadBack()
+        Dim blue As String = Path.Combine(Path.GetTempPath(), "blue-" & Guid.NewGuid().ToString("N") & ".png")
+        Using wallpaper As New Bitmap(64, 48)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(wallpaper)
+                g.Clear(Color.Blue)
+            End Using
+            wallpaper.Save(blue, Imaging.ImageFormat.Png)
+        End Using
         Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
         Sidebar.WhenShown(Of VirtualDesktopsPanel.PropertiesDlg)(Sub(dialog)
+                                                                     Dim wallpapers As ComboBox = Sidebar.Named(Of ComboBox)(dialog, "cboWallpaper2")
+                                                                     wallpapers.SelectedIndex = wallpapers.Items.Add(New VirtualDesktopsPanel.PictureInList(blue))
                                                                      Sidebar.Named(Of TextBox)(dialog, "txtTitle2").Text = "Work"
                                                                      Sidebar.Named(Of ComboBox)(dialog, "cboMode2").SelectedItem = "Tile"
                                                                      Sidebar.Named(Of CheckBox)(dialog, "chkUseThumbs").Checked = True
@@ -165,6 +184,14 @@ Public Class VirtualDesktopsTests
                                                                  End Sub)
         Sidebar.Choose(host.Panels(0), "Properties...")
         Assert.Equal("Work", Field(Of String)(host.Panels(0).Window, "title2"))
+        Assert.Equal(Picture(host, 2).Size, Picture(host, 2).Image.Size) ' the thumbnail made for the box as laid out
+        Sidebar.ClickOn(Picture(host, 2)) ' its wallpaper, as a bitmap, on the screen's background
+        Using corner As New Bitmap(1, 1)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(corner)
+                g.CopyFromScreen(1020, 760, 0, 0, corner.Size)
+            End Using
+            Assert.Equal(Color.Blue.ToArgb(), corner.GetPixel(0, 0).ToArgb())
+        End Using
         host = Sidebar.Restart(host, GetType(VirtualDesktopsPanel.Plugin))
         Dim saved As String = IO.File.ReadAllText(host.SettingsPath)
         Assert.Contains("title2=""Work""", saved)
