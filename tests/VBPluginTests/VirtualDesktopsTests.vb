@@ -42,7 +42,7 @@ Public Class VirtualDesktopsTests
         IO.File.WriteAllText(file, "<sidebar><panel class=""VirtualDesktopsPanel""><myVirtualDesktopSettings path1="""" path2="""" path3="""" path4="""" " &
             "actualpath1="""" actualpath2="""" actualpath3="""" actualpath4="""" mode1=""Stretch"" mode2=""Tile"" mode3=""Stretch"" mode4=""Stretch"" " &
             "showWallpaperButtons=""False"" title1=""One"" title2=""Two"" title3=""Three"" title4=""Four"" isolate=""True"" showTitles=""" & showTitles & """ " &
-            "takeDesktopScreenshots=""False"" useHighQualityScreenshots=""False"" /></panel></sidebar>")
+            "takeDesktopScreenshots=""True"" useHighQualityScreenshots=""False"" /></panel></sidebar>")
         Return file
     End Function
 
@@ -75,8 +75,10 @@ Public Class VirtualDesktopsTests
         Dim other As Process = Logo()
         Dim window As IntPtr = FindWindow("XLogo", "xlogo")
         Dim host As Host = Sidebar.Start(Isolated(True), GetType(VirtualDesktopsPanel.Plugin))
+        Dim preview As Object = Field(Of Object)(host.Panels(0).Window, "myDesktopHandler").myBitmap1
         Sidebar.ClickOn(Picture(host, 2))
         Assert.Equal(2, CurrentDesktop(host))
+        Assert.NotSame(preview, Field(Of Object)(host.Panels(0).Window, "myDesktopHandler").myBitmap1) ' the screen left is kept as desktop 1's preview
         Assert.Equal("1", Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Control Panel\Desktop").GetValue("TileWallpaper")) ' its positioning mode
         Assert.False(IsWindowVisible(window))
         Sidebar.Pump(400) ' the title is drawn in red at the screen's top left
