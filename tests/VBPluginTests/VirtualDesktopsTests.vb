@@ -89,6 +89,8 @@ Public Class VirtualDesktopsTests
 
         Sidebar.ClickOn(Picture(host, 3))
         Assert.False(IsWindowVisible(window))
+        Sidebar.Pump(2600)
+        Assert.Equal(0, RedPixels()) ' the title is gone after two seconds
         host.Close() ' closing shows every hidden window again
         Assert.True(IsWindowVisible(window))
         other.Kill()
