@@ -33,12 +33,7 @@ namespace PluginTests
         /// <summary>Sets the interval in the Properties dialog and presses the button named answer.</summary>
         static void Properties(Host host, int seconds, string answer)
         {
-            Sidebar.WhenShown<BatteryMonitor.PropertiesDlg>(dialog =>
-            {
-                Sidebar.Find<NumericUpDown>(dialog).Value = seconds;
-                Sidebar.Click(dialog, answer);
-            });
-            Sidebar.Choose(host.Panels[0], "Properties...");
+            Sidebar.Properties<BatteryMonitor.PropertiesDlg>(host, answer, dialog => Sidebar.Find<NumericUpDown>(dialog).Value = seconds);
         }
 
         [Fact]
@@ -81,13 +76,11 @@ namespace PluginTests
             Assert.Equal(60, Chart(host).Value);
 
             string about = null;
-            Sidebar.WhenShown<BatteryMonitor.PropertiesDlg>(dialog =>
+            Sidebar.Properties<BatteryMonitor.PropertiesDlg>(host, "Cancel", dialog =>
             {
                 Sidebar.AnswerMessage("SolvaDor", "OK", text => about = text);
                 Sidebar.Click(dialog, "About...");
-                Sidebar.Click(dialog, "Cancel");
             });
-            Sidebar.Choose(host.Panels[0], "Properties...");
             Assert.Contains("Battery Monitor", about);
             host.Close();
         }
@@ -108,8 +101,7 @@ namespace PluginTests
             File.WriteAllText(host.SettingsPath, "<sidebar><panel class=\"BatteryMonitor\"><updateInterval value=\"soon\" /></panel></sidebar>");
             host = Sidebar.Start(host.SettingsPath, typeof(BatteryMonitor.Plugin));
             decimal shown = 0;
-            Sidebar.WhenShown<BatteryMonitor.PropertiesDlg>(dialog => { shown = Sidebar.Find<NumericUpDown>(dialog).Value; Sidebar.Click(dialog, "Cancel"); });
-            Sidebar.Choose(host.Panels[0], "Properties...");
+            Sidebar.Properties<BatteryMonitor.PropertiesDlg>(host, "Cancel", dialog => shown = Sidebar.Find<NumericUpDown>(dialog).Value);
             Assert.Equal(30, shown);
             host.Close();
         }

@@ -40,15 +40,13 @@ namespace PluginTests
 
         static void SetProperties(Host host, string firstDay, bool weekNumbers, bool today)
         {
-            Sidebar.WhenShown<SimpleCalendar.PropertiesDlg>(dialog =>
+            Sidebar.Properties<SimpleCalendar.PropertiesDlg>(host, "OK", dialog =>
             {
                 ComboBox days = Sidebar.Find<ComboBox>(dialog);
                 days.SelectedIndex = days.FindStringExact(firstDay);
                 Sidebar.Find<CheckBox>(dialog, c => c.Text == "Show week numbers.").Checked = weekNumbers;
                 Sidebar.Find<CheckBox>(dialog, c => c.Text == "Show today caption.").Checked = today;
-                Sidebar.Click(dialog, "OK");
             });
-            Sidebar.Choose(host.Panels[0], "Properties...");
         }
 
         [Fact]
@@ -61,13 +59,11 @@ namespace PluginTests
             Assert.False(Calendar(host).ShowToday);
 
             string about = null;
-            Sidebar.WhenShown<SimpleCalendar.PropertiesDlg>(dialog =>
+            Sidebar.Properties<SimpleCalendar.PropertiesDlg>(host, "Cancel", dialog =>
             {
                 Sidebar.AnswerMessage("Solneza", "OK", text => about = text);
                 Sidebar.Click(dialog, "About...");
-                Sidebar.Click(dialog, "Cancel");
             });
-            Sidebar.Choose(host.Panels[0], "Properties...");
             Assert.Contains("SimpleCalendar", about);
             host.Close();
         }

@@ -52,6 +52,16 @@ namespace PluginTests
             return WaitForWindow(() => Field<IntPtr>(Panel(host), "capturedWindow"));
         }
 
+        /// <summary>Drags the dialog's finder tool from its picture to the screen point and lets it go there.</summary>
+        static void DropFinderOn(CapturePanel.WindowFinderDlg dialog, Point at)
+        {
+            dialog.Location = new Point(520, 0); // aside, off the window the finder is dropped on
+            Sidebar.Raise(Field<PictureBox>(dialog, "finderPicture"), "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0));
+            Cursor.Position = at;
+            Sidebar.Raise(dialog, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0));
+            Sidebar.Raise(dialog, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0));
+        }
+
         [Fact]
         public void RegistersAndSaysNoWindowIsSelected()
         {
@@ -70,20 +80,14 @@ namespace PluginTests
             Host host = Sidebar.Start(Sidebar.NewSettings(), typeof(CapturePanel.Plugin));
             SetForegroundWindow(window);
             string found = null;
-            Sidebar.WhenShown<CapturePanel.WindowFinderDlg>(dialog =>
+            IntPtr widget = CapturePanelTestsHelper.WindowAt(new Point(100, 495)); // xlogo's drawing window inside its top-level one
+            Sidebar.Properties<CapturePanel.WindowFinderDlg>(host, "btnOK", dialog =>
             {
-                dialog.Location = new Point(520, 0); // aside, off the window the finder is dropped on
-                Sidebar.Raise(Field<PictureBox>(dialog, "finderPicture"), "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0));
-                Cursor.Position = new Point(100, 495);
-                Sidebar.Raise(dialog, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0));
-                Sidebar.Raise(dialog, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0));
+                DropFinderOn(dialog, new Point(100, 495));
                 found = string.Join("|", new[] { "txtClass", "txtCaption", "txtOccurrence", "txtProcessName" }.Select(n => Field<TextBox>(dialog, n).Text));
                 Field<CheckBox>(dialog, "chkShowReleaseCapture").Checked = true;
                 Field<CheckBox>(dialog, "chkCloseApplication").Checked = false;
-                Sidebar.Click(dialog, "btnOK");
             });
-            IntPtr widget = CapturePanelTestsHelper.WindowAt(new Point(100, 495)); // xlogo's drawing window inside its top-level one
-            Sidebar.Choose(host.Panels[0], "Properties...");
             Assert.Equal("||1|xlogo", found); // the drawing window has no class or title of its own
             Assert.Equal(widget, Captured(host));
             Assert.Equal(Panel(host).Handle, GetParent(widget));
@@ -144,18 +148,12 @@ namespace PluginTests
             Point third = other.PointToScreen(new Point(10 + 95 * 2 + 40, 50));
             IntPtr target = CapturePanelTestsHelper.WindowAt(third);
             string occurrence = null;
-            Sidebar.WhenShown<CapturePanel.WindowFinderDlg>(dialog =>
+            Sidebar.Properties<CapturePanel.WindowFinderDlg>(host, "btnOK", dialog =>
             {
-                dialog.Location = new Point(520, 0); // aside, off the window the finder is dropped on
-                Sidebar.Raise(Field<PictureBox>(dialog, "finderPicture"), "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0));
-                Cursor.Position = third;
-                Sidebar.Raise(dialog, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0));
-                Sidebar.Raise(dialog, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0));
+                DropFinderOn(dialog, third);
                 occurrence = string.Join(",", dialog.SelectedWindowPath.Cast<CapturePanel.WindowInfo>().Select(w => w.Occurrence));
                 Field<CheckBox>(dialog, "chkCloseApplication").Checked = false; // the other window is this test's own
-                Sidebar.Click(dialog, "btnOK");
             });
-            Sidebar.Choose(host.Panels[0], "Properties...");
             Assert.EndsWith(",3,1", occurrence); // the third alike child, then its own drawing window
             Assert.Equal(target, Captured(host));
             host.Close();

@@ -37,12 +37,6 @@ namespace PluginTests
             Sidebar.Pump(600);
         }
 
-        static void Properties(Host host, Action<ClipboardViewer.CPropertiesDlg> set)
-        {
-            Sidebar.WhenShown<ClipboardViewer.CPropertiesDlg>(dialog => { set(dialog); Sidebar.Click(dialog, "OK"); });
-            Sidebar.Choose(host.Panels[0], "Properties...");
-        }
-
         [Fact]
         public void RegistersThePanel()
         {
@@ -63,7 +57,7 @@ namespace PluginTests
             Copy(() => Clipboard.SetDataObject(new DataObject(DataFormats.FileDrop, new[] { "/tmp/a.txt", "/tmp/b.txt" })));
             Assert.Equal("< 2 files >", Rows(host)[0]);
 
-            Properties(host, dialog => { dialog.MaxItemsUpDown = 2; dialog.ShowSingleLineText = false; });
+            Sidebar.Properties<ClipboardViewer.CPropertiesDlg>(host, "OK", dialog => { dialog.MaxItemsUpDown = 2; dialog.ShowSingleLineText = false; });
             Assert.Equal(new[] { "< 2 files >", "first line\nsecond line" }, Rows(host));
             Copy(() => Clipboard.SetText("newest"));
             Assert.Equal(new[] { "newest", "< 2 files >" }, Rows(host));
@@ -125,7 +119,7 @@ namespace PluginTests
             Sidebar.Pump(600);
             Assert.Equal(new[] { "top" }, Rows(host)); // the system clipboard is kept by default, so only its item stays
 
-            Properties(host, dialog => dialog.EmptyWindowsClipboard = true);
+            Sidebar.Properties<ClipboardViewer.CPropertiesDlg>(host, "OK", dialog => dialog.EmptyWindowsClipboard = true);
             Copy(() => Clipboard.SetText("gone"));
             Sidebar.Choose(host.Panels[0], "Clear Clipboard");
             Sidebar.Pump(600);
@@ -141,7 +135,7 @@ namespace PluginTests
             Copy(() => Clipboard.SetText("one"));
             Copy(() => Clipboard.SetText("two"));
             Copy(() => Clipboard.SetText("three"));
-            Properties(host, dialog => { dialog.MaxItemsUpDown = 5; dialog.PreventDuplicates = false; });
+            Sidebar.Properties<ClipboardViewer.CPropertiesDlg>(host, "OK", dialog => { dialog.MaxItemsUpDown = 5; dialog.PreventDuplicates = false; });
             DesktopSidebar.tagRECT rect = Clips(host).GetRowRect(Clips(host).Rows[1]);
             Sidebar.Choose(host.Panels[0], "Delete Item", Clips(host).PointToScreen(new Point(rect.left + 2, rect.top + 2)));
             Sidebar.Pump(300);
@@ -150,8 +144,7 @@ namespace PluginTests
             Assert.Contains("<preventduplicates value=\"no\" />", File.ReadAllText(host.SettingsPath));
             Assert.Equal(new[] { "three", "one" }, Rows(host));
             int kept = 0;
-            Sidebar.WhenShown<ClipboardViewer.CPropertiesDlg>(dialog => { kept = dialog.MaxItemsUpDown; Sidebar.Click(dialog, "Cancel"); });
-            Sidebar.Choose(host.Panels[0], "Properties...");
+            Sidebar.Properties<ClipboardViewer.CPropertiesDlg>(host, "Cancel", dialog => kept = dialog.MaxItemsUpDown);
             Assert.Equal(5, kept);
             host.Close();
         }

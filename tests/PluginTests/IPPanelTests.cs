@@ -36,12 +36,6 @@ namespace PluginTests
             return null;
         }
 
-        static void Properties(Host host, Action<IPPanel.CPropertiesDlg> set)
-        {
-            Sidebar.WhenShown<IPPanel.CPropertiesDlg>(dialog => { set(dialog); Sidebar.Click(dialog, "OK"); });
-            Sidebar.Choose(host.Panels[0], "Properties...");
-        }
-
         [Fact]
         public void RegistersThePanel()
         {
@@ -106,7 +100,7 @@ namespace PluginTests
         public void TheAdapterMenuTogglesAnAdapter()
         {
             Host host = Refreshed(Sidebar.NewSettings());
-            Properties(host, dialog => Sidebar.Find<CheckBox>(dialog, c => c.Name == "nade").Checked = true);
+            Sidebar.Properties<IPPanel.CPropertiesDlg>(host, "OK", dialog => Sidebar.Find<CheckBox>(dialog, c => c.Name == "nade").Checked = true);
             string caption = FirstAdapter();
             Sidebar.Choose(host.Panels[0], caption);
             Assert.Null(Row(host, 3));
@@ -120,18 +114,16 @@ namespace PluginTests
         {
             Host host = Refreshed(Sidebar.NewSettings());
             string reset = null;
-            Sidebar.WhenShown<IPPanel.CPropertiesDlg>(dialog =>
+            Sidebar.Properties<IPPanel.CPropertiesDlg>(host, "Cancel", dialog =>
             {
                 dialog.hn = "Host: ";
                 Sidebar.AnswerMessage("rq", "OK");
                 Sidebar.Click(dialog, "Reset");
                 reset = dialog.hn;
-                Sidebar.Click(dialog, "Cancel");
             });
-            Sidebar.Choose(host.Panels[0], "Properties...");
             Assert.Equal("hn", reset);
 
-            Properties(host, dialog => dialog.hn = "Host: ");
+            Sidebar.Properties<IPPanel.CPropertiesDlg>(host, "OK", dialog => dialog.hn = "Host: ");
             Assert.Equal("Host: \n" + Dns.GetHostName(), Row(host, 4).Text);
             host = Sidebar.Restart(host, typeof(IPpanel.Plugin));
             Assert.Contains("sHN=\"Host: \"", File.ReadAllText(host.SettingsPath));

@@ -119,15 +119,13 @@ namespace PluginTests
 
         static void Properties(Host host, bool counter, bool delete, string color, bool wrap)
         {
-            Sidebar.WhenShown<NotesEditor.CPropertiesDlg>(dialog =>
+            Sidebar.Properties<NotesEditor.CPropertiesDlg>(host, "OK", dialog =>
             {
                 Sidebar.Find<CheckBox>(dialog, c => c.Name == "m_chkShowNotesCounter").Checked = counter;
                 Sidebar.Find<CheckBox>(dialog, c => c.Name == "m_chkDeleteNote").Checked = delete;
                 Sidebar.Find<CheckBox>(dialog, c => c.Name == "m_chkWrapText").Checked = wrap;
                 Sidebar.Find<ComboBox>(dialog).SelectedItem = color;
-                Sidebar.Click(dialog, "OK");
             });
-            Sidebar.Choose(host.Panels[0], "Properties...");
         }
 
         [Fact]

@@ -64,6 +64,13 @@ namespace PluginTests
             WhenShown(form => form is T, form => act((T)form));
         }
 
+        /// <summary>Opens the panel's Properties from its menu, acts on the dialog and leaves it with the button named answer.</summary>
+        public static void Properties<T>(Host host, string answer, Action<T> act) where T : Form
+        {
+            WhenShown<T>(dialog => { act(dialog); Click(dialog, answer); });
+            Choose(host.Panels[0], "Properties...");
+        }
+
         /// <summary>Answers the message box that shows text by clicking its button named answer.</summary>
         public static void AnswerMessage(string text, string answer, Action<string> seen = null)
         {

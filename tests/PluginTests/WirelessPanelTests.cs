@@ -26,12 +26,6 @@ namespace PluginTests
             return Chart(host).Value;
         }
 
-        static void Properties(Host host, Action<WirelessPanel.PropertiesDlg> set)
-        {
-            Sidebar.WhenShown<WirelessPanel.PropertiesDlg>(dialog => { set(dialog); Sidebar.Click(dialog, "OK"); });
-            Sidebar.Choose(host.Panels[0], "Properties...");
-        }
-
         [Fact]
         public void RegistersAPerformanceTicket()
         {
@@ -50,7 +44,7 @@ namespace PluginTests
             Assert.Equal(50, Shown(host)); // limits -100..-50
             Signal(-20);
             Assert.Equal(100, Shown(host)); // capped
-            Properties(host, dialog => { dialog.uselims.Checked = false; dialog.offcustom.Checked = true; dialog.customoffset.Text = "90"; dialog.multcustom.Checked = true; dialog.custommultiplier.Text = "3"; dialog.usecaps.Checked = false; });
+            Sidebar.Properties<WirelessPanel.PropertiesDlg>(host, "OK", dialog => { dialog.uselims.Checked = false; dialog.offcustom.Checked = true; dialog.customoffset.Text = "90"; dialog.multcustom.Checked = true; dialog.custommultiplier.Text = "3"; dialog.usecaps.Checked = false; });
             Assert.Equal(210, Shown(host)); // (-20 + 90) * 3
             Signal(null);
             Assert.Equal(0, Shown(host)); // no wireless: the error reading
@@ -71,7 +65,7 @@ namespace PluginTests
             Sidebar.Pump(1500);
             Assert.Empty(host.Factory.OpenDetails);
 
-            Properties(host, dialog => dialog.showdetails.Checked = false);
+            Sidebar.Properties<WirelessPanel.PropertiesDlg>(host, "OK", dialog => dialog.showdetails.Checked = false);
             Sidebar.Raise(Chart(host), "OnMouseHover", EventArgs.Empty);
             Assert.Empty(host.Factory.OpenDetails);
             host.Close();
@@ -83,7 +77,7 @@ namespace PluginTests
             Signal(-75);
             Host host = Sidebar.Start(Sidebar.NewSettings(), typeof(WirelessPanel.Plugin));
             bool offsetWithLimits = true, offsetWithout = false, customBox = true;
-            Properties(host, dialog =>
+            Sidebar.Properties<WirelessPanel.PropertiesDlg>(host, "OK", dialog =>
             {
                 offsetWithLimits = dialog.useoffset.Enabled;
                 dialog.uselims.Checked = false;
@@ -104,13 +98,13 @@ namespace PluginTests
         {
             Signal(-20);
             Host host = Sidebar.Start(Sidebar.NewSettings(), typeof(WirelessPanel.Plugin));
-            Properties(host, dialog => { dialog.uselims.Checked = false; dialog.offcustom.Checked = true; dialog.customoffset.Text = "90"; dialog.multcustom.Checked = true; dialog.custommultiplier.Text = "3"; dialog.usecaps.Checked = false; dialog.title.Text = "WLAN"; dialog.min.Text = "-90"; dialog.max.Text = "-30"; });
+            Sidebar.Properties<WirelessPanel.PropertiesDlg>(host, "OK", dialog => { dialog.uselims.Checked = false; dialog.offcustom.Checked = true; dialog.customoffset.Text = "90"; dialog.multcustom.Checked = true; dialog.custommultiplier.Text = "3"; dialog.usecaps.Checked = false; dialog.title.Text = "WLAN"; dialog.min.Text = "-90"; dialog.max.Text = "-30"; });
             host = Sidebar.Restart(host, typeof(WirelessPanel.Plugin));
             Assert.Contains("<title value=\"WLAN\" />", File.ReadAllText(host.SettingsPath));
             Assert.Equal("WLAN", Chart(host).Label);
             Assert.Equal(210, Shown(host));
             string limits = null;
-            Properties(host, dialog => limits = dialog.min.Text + dialog.max.Text);
+            Sidebar.Properties<WirelessPanel.PropertiesDlg>(host, "OK", dialog => limits = dialog.min.Text + dialog.max.Text);
             Assert.Equal("-90-30", limits);
             host.Close();
         }

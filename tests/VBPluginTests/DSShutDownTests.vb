@@ -23,14 +23,6 @@ Public Class DSShutDownTests
         Return host.Panels(0).Window.Controls.OfType(Of SkinButton)().First(Function(b) b.SkinName = skin)
     End Function
 
-    Private Shared Sub Properties(ByVal host As Host, ByVal setting As Action(Of dsshutdown.PropertiesDlg))
-        Sidebar.WhenShown(Of dsshutdown.PropertiesDlg)(Sub(dialog)
-                                                            setting(dialog)
-                                                            Sidebar.Click(dialog, "m_btnOK")
-                                                        End Sub)
-        Sidebar.Choose(host.Panels(0), "Properties...")
-    End Sub
-
     <Fact>
     Public Sub RegistersThePanel()
         Dim host As Host = Start()
@@ -65,10 +57,10 @@ Public Class DSShutDownTests
         Sidebar.ClickOn(Button(host, "reboot"))
         Assert.Equal({RestartOptions.Reboot}, WindowsController.Requests.ToArray())
 
-        Properties(host, Sub(dialog)
-                             Sidebar.Named(Of CheckBox)(dialog, "chkConfirm").Checked = False
-                             Sidebar.Named(Of CheckBox)(dialog, "chkHibernate").Checked = True
-                         End Sub)
+        Sidebar.Properties(Of dsshutdown.PropertiesDlg)(host, "m_btnOK", Sub(dialog)
+                                                                             Sidebar.Named(Of CheckBox)(dialog, "chkConfirm").Checked = False
+                                                                             Sidebar.Named(Of CheckBox)(dialog, "chkHibernate").Checked = True
+                                                                         End Sub)
         Sidebar.ClickOn(Button(host, "hibernate"))
         Assert.Equal(RestartOptions.Hibernate, WindowsController.Requests(1))
         host.Close()
@@ -77,11 +69,11 @@ Public Class DSShutDownTests
     <Fact>
     Public Sub PropertiesChooseTheButtonsAndRelayThem()
         Dim host As Host = Start()
-        Properties(host, Sub(dialog)
-                             Sidebar.Named(Of CheckBox)(dialog, "chkLogoff").Checked = False
-                             Sidebar.Named(Of CheckBox)(dialog, "chkLock").Checked = True
-                             Sidebar.Named(Of CheckBox)(dialog, "chkSwitchUser").Checked = True
-                         End Sub)
+        Sidebar.Properties(Of dsshutdown.PropertiesDlg)(host, "m_btnOK", Sub(dialog)
+                                                                             Sidebar.Named(Of CheckBox)(dialog, "chkLogoff").Checked = False
+                                                                             Sidebar.Named(Of CheckBox)(dialog, "chkLock").Checked = True
+                                                                             Sidebar.Named(Of CheckBox)(dialog, "chkSwitchUser").Checked = True
+                                                                         End Sub)
         Dim row As List(Of SkinButton) = Shown(host)
         Assert.Equal({"shutdown", "reboot", "lock", "switchuser"}, row.Select(Function(b) b.SkinName).ToArray())
         Assert.InRange(row(0).Left - (host.Panels(0).Window.Width - row(3).Right), -1, 1)
@@ -91,11 +83,11 @@ Public Class DSShutDownTests
     <Fact>
     Public Sub TheEightSettingsAreSavedAndReadBack()
         Dim host As Host = Start()
-        Properties(host, Sub(dialog)
-                             Sidebar.Named(Of CheckBox)(dialog, "chkConfirm").Checked = False
-                             Sidebar.Named(Of CheckBox)(dialog, "chkShutdown").Checked = False
-                             Sidebar.Named(Of CheckBox)(dialog, "chkSuspend").Checked = True
-                         End Sub)
+        Sidebar.Properties(Of dsshutdown.PropertiesDlg)(host, "m_btnOK", Sub(dialog)
+                                                                             Sidebar.Named(Of CheckBox)(dialog, "chkConfirm").Checked = False
+                                                                             Sidebar.Named(Of CheckBox)(dialog, "chkShutdown").Checked = False
+                                                                             Sidebar.Named(Of CheckBox)(dialog, "chkSuspend").Checked = True
+                                                                         End Sub)
         host.Close()
         host.Window.Dispose()
         Assert.Contains("<ShowSuspend value=""yes"" />", File.ReadAllText(host.SettingsPath))

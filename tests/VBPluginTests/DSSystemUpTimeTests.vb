@@ -22,14 +22,6 @@ Public Class DSSystemUpTimeTests
         Return TimeSpan.FromSeconds(Double.Parse(File.ReadAllText("/proc/uptime").Split(" "c)(0), Globalization.CultureInfo.InvariantCulture))
     End Function
 
-    Private Shared Sub Properties(ByVal host As Host, ByVal setting As Action(Of dssystemuptime.PropertiesDlg))
-        Sidebar.WhenShown(Of dssystemuptime.PropertiesDlg)(Sub(dialog)
-                                                                setting(dialog)
-                                                                Sidebar.Click(dialog, "m_btnOK")
-                                                            End Sub)
-        Sidebar.Choose(host.Panels(0), "Properties...")
-    End Sub
-
     <Fact>
     Public Sub RegistersThePanel()
         Dim host As Host = Start()
@@ -52,7 +44,7 @@ Public Class DSSystemUpTimeTests
         Dim tip As ToolTip = host.Panels(0).Window.GetType().GetProperty("Tip", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(host.Panels(0).Window)
         Assert.Equal("DSSystemUptime_Hours", tip.GetToolTip(Counter(host, 2)))
 
-        Properties(host, Sub(dialog) Sidebar.Named(Of CheckBox)(dialog, "chkSimple").Checked = True)
+        Sidebar.Properties(Of dssystemuptime.PropertiesDlg)(host, "m_btnOK", Sub(dialog) Sidebar.Named(Of CheckBox)(dialog, "chkSimple").Checked = True)
         host.Tick()
         Dim line As TextOutput = Sidebar.Find(Of TextOutput)(host.Panels(0).Window)
         Assert.True(line.Visible)
@@ -68,17 +60,17 @@ Public Class DSSystemUpTimeTests
         Dim host As Host = Start()
         Dim preview As Drawing.Image = Nothing
         Dim aboutShown As Boolean = False
-        Properties(host, Sub(dialog)
-                             Sidebar.Named(Of CheckBox)(dialog, "chkShowMilliSeconds").Checked = True
-                             Sidebar.Named(Of ComboBox)(dialog, "cboThemes").SelectedIndex = 2
-                             Sidebar.Named(Of ComboBox)(dialog, "cboAnimate").SelectedIndex = 3
-                             preview = Sidebar.Named(Of PictureBox)(dialog, "picView").Image
-                             Sidebar.WhenShown(Of dssystemuptime.About)(Sub(about)
-                                                                            aboutShown = True
-                                                                            Sidebar.Raise(Sidebar.Named(Of LinkLabel)(about, "LinkLabel1"), "OnLinkClicked", New LinkLabelLinkClickedEventArgs(Nothing))
-                                                                        End Sub)
-                             Sidebar.Click(dialog, "btnAbout")
-                         End Sub)
+        Sidebar.Properties(Of dssystemuptime.PropertiesDlg)(host, "m_btnOK", Sub(dialog)
+                                                                                 Sidebar.Named(Of CheckBox)(dialog, "chkShowMilliSeconds").Checked = True
+                                                                                 Sidebar.Named(Of ComboBox)(dialog, "cboThemes").SelectedIndex = 2
+                                                                                 Sidebar.Named(Of ComboBox)(dialog, "cboAnimate").SelectedIndex = 3
+                                                                                 preview = Sidebar.Named(Of PictureBox)(dialog, "picView").Image
+                                                                                 Sidebar.WhenShown(Of dssystemuptime.About)(Sub(about)
+                                                                                                                                aboutShown = True
+                                                                                                                                Sidebar.Raise(Sidebar.Named(Of LinkLabel)(about, "LinkLabel1"), "OnLinkClicked", New LinkLabelLinkClickedEventArgs(Nothing))
+                                                                                                                            End Sub)
+                                                                                 Sidebar.Click(dialog, "btnAbout")
+                                                                             End Sub)
         Assert.NotNull(preview)
         Assert.True(aboutShown)
         Assert.Equal(CounterNumbersTheme.Theme03, Counter(host, 1).NumbersTheme)
@@ -100,11 +92,11 @@ Public Class DSSystemUpTimeTests
     <Fact>
     Public Sub TheFiveSettingsAreSavedAndReadBack()
         Dim host As Host = Start()
-        Properties(host, Sub(dialog)
-                             Sidebar.Named(Of CheckBox)(dialog, "chkShowSeconds").Checked = False
-                             Sidebar.Named(Of ComboBox)(dialog, "cboThemes").SelectedIndex = 4
-                             Sidebar.Named(Of ComboBox)(dialog, "cboAnimate").SelectedIndex = 1
-                         End Sub)
+        Sidebar.Properties(Of dssystemuptime.PropertiesDlg)(host, "m_btnOK", Sub(dialog)
+                                                                                 Sidebar.Named(Of CheckBox)(dialog, "chkShowSeconds").Checked = False
+                                                                                 Sidebar.Named(Of ComboBox)(dialog, "cboThemes").SelectedIndex = 4
+                                                                                 Sidebar.Named(Of ComboBox)(dialog, "cboAnimate").SelectedIndex = 1
+                                                                             End Sub)
         host.Close()
         host.Window.Dispose()
         Assert.Contains("<AnimationSpeed value=""40"" />", File.ReadAllText(host.SettingsPath))

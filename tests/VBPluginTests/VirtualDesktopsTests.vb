@@ -57,11 +57,16 @@ Public Class VirtualDesktopsTests
         host.Close()
     End Sub
 
+    ''' <summary>What the screen shows in the area.</summary>
+    Private Shared Function FromScreen(ByVal area As Rectangle) As Bitmap
+        FromScreen = New Bitmap(area.Width, area.Height)
+        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(FromScreen)
+            g.CopyFromScreen(area.Location, Drawing.Point.Empty, area.Size)
+        End Using
+    End Function
+
     Private Shared Function RedPixels() As Integer
-        Using screen As New Bitmap(200, 50)
-            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(screen)
-                g.CopyFromScreen(0, 0, 0, 0, screen.Size)
-            End Using
+        Using screen As Bitmap = FromScreen(New Rectangle(0, 0, 200, 50))
             For x As Integer = 0 To 199
                 For y As Integer = 0 To 49
                     If screen.GetPixel(x, y).ToArgb() = Color.Red.ToArgb() Then RedPixels += 1
@@ -178,22 +183,17 @@ Public Class VirtualDesktopsTests
             wallpaper.Save(blue, Imaging.ImageFormat.Png)
         End Using
         Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
-        Sidebar.WhenShown(Of VirtualDesktopsPanel.PropertiesDlg)(Sub(dialog)
-                                                                     Dim wallpapers As ComboBox = Sidebar.Named(Of ComboBox)(dialog, "cboWallpaper2")
-                                                                     wallpapers.SelectedIndex = wallpapers.Items.Add(New VirtualDesktopsPanel.PictureInList(blue))
-                                                                     Sidebar.Named(Of TextBox)(dialog, "txtTitle2").Text = "Work"
-                                                                     Sidebar.Named(Of ComboBox)(dialog, "cboMode2").SelectedItem = "Tile"
-                                                                     Sidebar.Named(Of CheckBox)(dialog, "chkUseThumbs").Checked = True
-                                                                     Sidebar.Click(dialog, "btnOK")
-                                                                 End Sub)
-        Sidebar.Choose(host.Panels(0), "Properties...")
+        Sidebar.Properties(Of VirtualDesktopsPanel.PropertiesDlg)(host, "btnOK", Sub(dialog)
+                                                                                     Dim wallpapers As ComboBox = Sidebar.Named(Of ComboBox)(dialog, "cboWallpaper2")
+                                                                                     wallpapers.SelectedIndex = wallpapers.Items.Add(New VirtualDesktopsPanel.PictureInList(blue))
+                                                                                     Sidebar.Named(Of TextBox)(dialog, "txtTitle2").Text = "Work"
+                                                                                     Sidebar.Named(Of ComboBox)(dialog, "cboMode2").SelectedItem = "Tile"
+                                                                                     Sidebar.Named(Of CheckBox)(dialog, "chkUseThumbs").Checked = True
+                                                                                 End Sub)
         Assert.Equal("Work", Field(Of String)(host.Panels(0).Window, "title2"))
         Assert.Equal(Picture(host, 2).Size, Picture(host, 2).Image.Size) ' the thumbnail made for the box as laid out
         Sidebar.ClickOn(Picture(host, 2)) ' its wallpaper, as a bitmap, on the screen's background
-        Using corner As New Bitmap(1, 1)
-            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(corner)
-                g.CopyFromScreen(1020, 760, 0, 0, corner.Size)
-            End Using
+        Using corner As Bitmap = FromScreen(New Rectangle(1020, 760, 1, 1))
             Assert.Equal(Color.Blue.ToArgb(), corner.GetPixel(0, 0).ToArgb())
         End Using
         host = Sidebar.Restart(host, GetType(VirtualDesktopsPanel.Plugin))
