@@ -151,6 +151,7 @@ Public Class Panel
                     ' example, 123 days needs 3 digits.
                     If Counter1.DigitCount <> strDays.Length Then
                         Counter1.DigitCount = strDays.Length
+                        ArrangeDigits()
                     End If
 
                     If Counter1.Value <> Long.Parse(strDays) Then
@@ -181,7 +182,7 @@ Public Class Panel
         End If
         ' Showing and laying out the counters waits until the second tick, after the first tick
         ' has set Counter1.DigitCount from the day count. The count then stops at 2, so this runs
-        ' only once; later layout comes from Resize and ShowProperties.
+        ' only once; later layout comes from Resize, ShowProperties and a new day digit.
         If m_intTickCount = 1 Then
             ' ShowHideCounters must run before ArrangeDigits. It makes all four separators
             ' visible, and ArrangeDigits then hides the ones after columns that are switched off.

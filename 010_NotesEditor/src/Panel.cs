@@ -259,7 +259,7 @@ namespace NotesEditor
 		
 		public int GetFitHeight(int width) 
 		{
-			return m_notes.GetFitHeight(width);
+			return (m_bShowNotesCounter ? m_notesCounter.GetFitHeight() : 0) + m_notes.GetFitHeight(width);
 		}
 		 
 		public void Close() 

@@ -391,10 +391,10 @@ namespace WirelessPanel
 			else if (limits == true)
 			{
 				double range, temp;
-				// Maps min..max onto 0..100 using absolute values. With min -100, max -50 and a
+				// Maps min..max onto 0..100 with the reading's sign. With min -100, max -50 and a
 				// reading of -75, range is 50, temp is 25 and the result is 50.
-				range = Math.Abs(Math.Abs(max) - Math.Abs(min));
-				temp = Math.Abs(Math.Abs(val) - Math.Abs(min));
+				range = max - min;
+				temp = val - min;
 				val = ((temp * 100) / range);
 			}
 			else

@@ -331,10 +331,13 @@ namespace SidebarHost
         /// <summary>The skin name's last part, e.g. "Up" for "FileBrowser.Up".</summary>
         public string SkinName { get { string name = skins.Name(NormalSkin); return name.Substring(name.LastIndexOf('.') + 1); } }
 
+        /// <summary>The face has the skin's natural size, top left, whatever size the button is moved to; a skin named "…Disabled" is drawn inactive.</summary>
         protected override void OnPaint(PaintEventArgs e)
         {
-            ControlPaint.DrawButton(e.Graphics, ClientRectangle, ButtonState.Normal);
-            TextRenderer.DrawText(e.Graphics, SkinName, Font, ClientRectangle, ForeColor,
+            Rectangle face = new Rectangle(0, 0, GetSize().cx, GetSize().cy);
+            bool disabled = SkinName.EndsWith("Disabled");
+            ControlPaint.DrawButton(e.Graphics, face, disabled ? ButtonState.Inactive : ButtonState.Normal);
+            TextRenderer.DrawText(e.Graphics, SkinName, Font, face, disabled ? SystemColors.GrayText : ForeColor,
                 TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter | TextFormatFlags.WordBreak);
         }
     }

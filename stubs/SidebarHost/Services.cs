@@ -34,17 +34,19 @@ namespace SidebarHost
         public ISkinElement GetCustom(string name, ESkinState state) { return new SkinElement(name); }
     }
 
-    /// <summary>White fill, a text colour taken from the name's last part when it names a colour ("red"), else black.</summary>
+    /// <summary>White fill (light grey for a title, so a title's text on it shows apart from a white body), a text colour taken from the name's last part when it names a colour ("red"), else black.</summary>
     public class SkinElement : ISkinElement
     {
         public readonly Color Text = Color.Black;
+        readonly bool title;
         public SkinElement(string name)
         {
+            title = name.EndsWith("Title");
             Color named = Color.FromName(name.Substring(name.LastIndexOf('.') + 1));
             if (named.IsKnownColor && !named.IsSystemColor) Text = named;
         }
         public tagSIZE GetImageSize() { return new tagSIZE { cx = 24, cy = 24 }; }
-        public uint GetFillColor() { return 0xFFFFFFFF; }
+        public uint GetFillColor() { return title ? 0xFFD3D3D3 : 0xFFFFFFFF; }
         public uint GetTextColor() { return (uint)Text.ToArgb() | 0xFF000000; }
         public string GetFontFamily() { return SystemFonts.DefaultFont.FontFamily.Name; }
         public int GetFontSize() { return 8; }
@@ -70,6 +72,7 @@ namespace SidebarHost
             {
                 case EGlobalParam.DETAILS_SHOW_DELAY: return 500;
                 case EGlobalParam.DETAILS_HIDE_DELAY: return 1000;
+                case EGlobalParam.eGlobalBarPosition: return 1; // the host docks at the right edge
                 default: return 0;
             }
         }

@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using SidebarHost;
@@ -19,9 +20,15 @@ namespace PluginTests
             Assert.Equal("SimpleCalendar", host.Registered[0].PanelClass);
             MonthCalendar calendar = Calendar(host);
             Assert.Equal(8, calendar.Font.Size);
-            Assert.Equal(Color.White.ToArgb(), calendar.TitleBackColor.ToArgb());
+            Assert.Equal(Color.LightGray.ToArgb(), calendar.TitleBackColor.ToArgb());
             Assert.Equal(Color.Black.ToArgb(), calendar.ForeColor.ToArgb());
             Assert.Equal(calendar.Height, host.Panels[0].Holder.Height);
+            // the weekday names, drawn in the title's colour, show on the white body
+            int x = calendar.Width / 2, y = 0;
+            while (calendar.HitTest(x, y).HitArea != MonthCalendar.HitArea.DayOfWeek) y++;
+            Rectangle row = new Rectangle(0, y, calendar.Width, 10);
+            using (Bitmap shot = Sidebar.Shot(calendar))
+                Assert.Contains(Enumerable.Range(0, row.Width * row.Height), i => shot.GetPixel(row.X + i % row.Width, row.Y + i / row.Width).ToArgb() != Color.White.ToArgb());
             host.Close();
         }
 
@@ -98,6 +105,9 @@ namespace PluginTests
             SkinButton button = Sidebar.Find<SkinButton>(host.Panels[0].Window);
             Assert.Equal("StartMenu.button", host.Skins.Name(button.NormalSkin));
             Assert.Equal(24, host.Panels[0].Holder.Height);
+            // the face shows within the 24 px the panel is given
+            using (Bitmap shot = Sidebar.Shot(host.Panels[0].Holder))
+                Assert.Contains(Enumerable.Range(0, 400), i => shot.GetPixel(2 + i % 20, 2 + i / 20).GetBrightness() < 0.5);
             host.Close();
         }
 
@@ -111,8 +121,9 @@ namespace PluginTests
             Assert.NotEqual(IntPtr.Zero, menu);
             DesktopSidebar.tagRECT rect;
             Assert.True(GetWindowRect(menu, out rect));
-            Point corner = panel.PointToScreen(new Point(panel.Width, 0));
-            Assert.Equal(corner.X, rect.left);
+            Point corner = panel.PointToScreen(Point.Empty); // the bar is on the right: the menu opens left of the panel
+            Assert.Equal(corner.X - (rect.right - rect.left), rect.left);
+            Assert.InRange(rect.left, 0, corner.X);
             Assert.Equal(corner.Y, rect.top);
             host.Close();
         }

@@ -89,10 +89,14 @@ namespace PluginTests
             Sidebar.ClickOn(Button(host, 100));
             Assert.Equal(dir, Viewer(host).P_CurrentFolder.TrimEnd('/'));
 
-            // with nothing selected Delete is disabled: its skin says so and a click does nothing
+            // with nothing selected Delete is disabled: its skin says so and its face shows it
+            Select(host, "sub");
+            System.Drawing.Bitmap enabled = Sidebar.Shot(Button(host, 200));
             Viewer(host).F_UnSelectAll();
             Sidebar.Pump();
             Assert.Equal("FileBrowser.DeleteButtonDisabled", host.Skins.Name(Button(host, 200).NormalSkin));
+            System.Drawing.Bitmap disabled = Sidebar.Shot(Button(host, 200));
+            Assert.Contains(Enumerable.Range(0, 24 * 24), i => enabled.GetPixel(i % 24, i / 24) != disabled.GetPixel(i % 24, i / 24));
             host.Close();
         }
 

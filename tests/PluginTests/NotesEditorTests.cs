@@ -44,12 +44,14 @@ namespace PluginTests
             Host host = Sidebar.Start(Sidebar.NewSettings(), typeof(NotesEditor.Plugin));
             Assert.Equal("NotesEditor", host.Registered[0].PanelClass);
             Assert.Equal("No Notes", Counter(host).Text);
+            Assert.True(host.Panels[0].Holder.Height >= Counter(host).Bottom); // the whole counter line shows
             Add(() => Sidebar.ClickOn(Counter(host)), "one", "Red");
             Assert.Equal("1 Note", Counter(host).Text);
             Assert.Equal("red", Skin(host, 0));
             Add(() => Sidebar.ClickOn(Counter(host)), "two", "Turquoise");
             Assert.Equal("2 Notes", Counter(host).Text);
             Assert.Equal("turquoise", Skin(host, 1));
+            Assert.True(Notes(host).Top + Notes(host).GetRowRect(Notes(host).Rows[1]).bottom <= host.Panels[0].Holder.Height); // below the counter, the last note shows
             host.Close();
         }
 

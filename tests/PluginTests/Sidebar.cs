@@ -120,6 +120,17 @@ namespace PluginTests
             Assert.Fail("no menu item " + text);
         }
 
+        /// <summary>What the control shows on the screen, once the window has painted.</summary>
+        public static System.Drawing.Bitmap Shot(Control control)
+        {
+            Pump(300);
+            System.Drawing.Rectangle area = control.RectangleToScreen(control.ClientRectangle);
+            System.Drawing.Bitmap shot = new System.Drawing.Bitmap(area.Width, area.Height);
+            using (System.Drawing.Graphics graphics = System.Drawing.Graphics.FromImage(shot))
+                graphics.CopyFromScreen(area.Location, System.Drawing.Point.Empty, area.Size);
+            return shot;
+        }
+
         public static T Find<T>(Control root, Func<T, bool> match) where T : Control
         {
             if (root is T && match((T)root)) return (T)root;

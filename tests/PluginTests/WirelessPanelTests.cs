@@ -42,6 +42,8 @@ namespace PluginTests
             Signal(-75);
             Host host = Sidebar.Start(Sidebar.NewSettings(), typeof(WirelessPanel.Plugin));
             Assert.Equal(50, Shown(host)); // limits -100..-50
+            Signal(-120);
+            Assert.Equal(0, Shown(host)); // below the minimum: capped at 0
             Signal(-20);
             Assert.Equal(100, Shown(host)); // capped
             Sidebar.Properties<WirelessPanel.PropertiesDlg>(host, "OK", dialog => { dialog.uselims.Checked = false; dialog.offcustom.Checked = true; dialog.customoffset.Text = "90"; dialog.multcustom.Checked = true; dialog.custommultiplier.Text = "3"; dialog.usecaps.Checked = false; });

@@ -56,6 +56,19 @@ Public Class DSSystemUpTimeTests
     End Sub
 
     <Fact>
+    Public Sub ADayCountGainingADigitLaysTheRowOutAgain()
+        Dim host As Host = Start()
+        Dim upTime As New Diagnostics.PerformanceCounter("System", "System Up Time", False)
+        For Each days As Integer In {9, 10}
+            upTime.RawValue = days * 86400L
+            host.Panels(0).Panel.Tick(False)
+        Next
+        Assert.Equal(2, Counter(host, 1).DigitCount)
+        Assert.Equal(Counter(host, 1).Right, Sidebar.Named(Of PictureBox)(host.Panels(0).Window, "PictureBox1").Left)
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub PropertiesApplyThemeSpeedAndDigitsAndShowAbout()
         Dim host As Host = Start()
         Dim preview As Drawing.Image = Nothing
