@@ -47,6 +47,7 @@ namespace SidebarHost
             else Document.AppendChild(Document.CreateElement("sidebar"));
             // Windows always has the user's desktop settings key; Mono's registry starts without it.
             Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Control Panel\\Desktop").Close();
+            SetClipboardFilesCallback(filesSet);
             Window.Text = "Sidebar";
             Window.AutoScroll = true;
             Window.ClientSize = new Size(220, 400);
@@ -81,6 +82,29 @@ namespace SidebarHost
             string seconds = File.ReadAllText("/proc/uptime").Split(' ')[0];
             upTime.RawValue = (long)double.Parse(seconds, System.Globalization.CultureInfo.InvariantCulture);
         }
+
+        delegate void FilesSet(IntPtr files);
+
+        [System.Runtime.InteropServices.DllImport("user32.dll")]
+        static extern void SetClipboardFilesCallback(FilesSet callback);
+
+        /// <summary>
+        /// Windows has one clipboard: the files a plug-in sets as CF_HDROP through the win32
+        /// stand-in (one byte a character, each path ended by a zero, the list by another) go on
+        /// Windows Forms' clipboard as a FileDrop.
+        /// </summary>
+        static readonly FilesSet filesSet = delegate(IntPtr files)
+        {
+            List<string> paths = new List<string>();
+            for (string path = ""; ; files += 1)
+            {
+                byte character = System.Runtime.InteropServices.Marshal.ReadByte(files);
+                if (character != 0) path += (char)character;
+                else if (path == "") break;
+                else { paths.Add(path); path = ""; }
+            }
+            Clipboard.SetDataObject(new DataObject(DataFormats.FileDrop, paths.ToArray()));
+        };
 
         /// <summary>Creates and loads every IPlugin of the assembly at path.</summary>
         public void LoadPlugin(string path)

@@ -791,14 +791,33 @@ int SHGetDesktopFolder(void **folder)
 }
 
 /* The layout 005 declares: hwnd, wFunc, pFrom, pTo, fFlags, fAnyOperationsAborted,
- * hNameMappings, lpszProgressTitle; pFrom and pTo are lists ended by two zeros. */
+ * hNameMappings, lpszProgressTitle; pFrom and pTo are UTF-16 lists ended by two zeros. */
+typedef unsigned short WCHAR;
 typedef struct {
     unsigned long hwnd;
     int wFunc;
-    const char *pFrom, *pTo;
+    const WCHAR *pFrom, *pTo;
     int fFlags, fAnyOperationsAborted, hNameMappings;
-    const char *lpszProgressTitle;
+    const WCHAR *lpszProgressTitle;
 } SHFILEOPSTRUCT;
+
+/* One UTF-16 string as UTF-8; returns the number of code units read. */
+static size_t utf8(const WCHAR *in, char *out, size_t size)
+{
+    size_t n = 0, i = 0;
+    for (; in && in[i] && n + 4 < size; i++) {
+        unsigned int c = in[i];
+        if (c >= 0xD800 && c < 0xDC00 && in[i + 1] >= 0xDC00 && in[i + 1] < 0xE000)
+            c = 0x10000 + ((c - 0xD800) << 10) + (in[++i] - 0xDC00);
+        if (c < 0x80) out[n++] = c;
+        else if (c < 0x800) { out[n++] = 0xC0 | c >> 6; out[n++] = 0x80 | (c & 0x3F); }
+        else if (c < 0x10000) { out[n++] = 0xE0 | c >> 12; out[n++] = 0x80 | (c >> 6 & 0x3F); out[n++] = 0x80 | (c & 0x3F); }
+        else { out[n++] = 0xF0 | c >> 18; out[n++] = 0x80 | (c >> 12 & 0x3F); out[n++] = 0x80 | (c >> 6 & 0x3F); out[n++] = 0x80 | (c & 0x3F); }
+    }
+    out[n] = 0;
+    while (in && in[i]) i++;
+    return i;
+}
 
 #define FO_MOVE 1
 #define FO_COPY 2
@@ -871,16 +890,18 @@ static int remove_path(const char *path)
 
 /* Copy, move, delete or rename each source; copies and moves go into pTo when it is a folder,
  * else to pTo itself. There is no recycle bin: a delete deletes. Returns 0 when all succeed. */
-int SHFileOperationA(SHFILEOPSTRUCT *op)
+int SHFileOperationW(SHFILEOPSTRUCT *op)
 {
-    char to_dir[PATH_MAX];
+    char to_dir[PATH_MAX], path[PATH_MAX];
     struct stat st;
     int failed = 0;
-    unix_path(op->pTo, to_dir, sizeof to_dir);
+    utf8(op->pTo, path, sizeof path);
+    unix_path(path, to_dir, sizeof to_dir);
     int into = !stat(to_dir, &st) && S_ISDIR(st.st_mode);
-    for (const char *item = op->pFrom; item && *item; item += strlen(item) + 1) {
+    for (const WCHAR *item = op->pFrom; item && *item;) {
         char from[PATH_MAX], to[PATH_MAX];
-        unix_path(item, from, sizeof from);
+        item += utf8(item, path, sizeof path) + 1;
+        unix_path(path, from, sizeof from);
         const char *base = strrchr(from, '/');
         base = base ? base + 1 : from;
         if (into && op->wFunc != FO_RENAME) snprintf(to, sizeof to, "%s/%s", to_dir, base);
@@ -898,7 +919,7 @@ int SHFileOperationA(SHFILEOPSTRUCT *op)
     op->fAnyOperationsAborted = 0;
     return failed ? 0x7C : 0; /* DE_INVALIDFILES */
 }
-int SHFileOperation(SHFILEOPSTRUCT *op) { return SHFileOperationA(op); }
+int SHFileOperation(SHFILEOPSTRUCT *op) { return SHFileOperationW(op); }
 
 /* ---------------- user32: beeps, the native clipboard, menus ---------------- */
 
@@ -910,12 +931,26 @@ int MessageBeep(int type)
     return 1;
 }
 
-/* The native clipboard is the program's own; it holds what was last set. */
+/* The native clipboard is the program's own; it holds what was last set. Windows has one
+ * clipboard for native and Windows Forms code alike: the host program registers where a list of
+ * files set as CF_HDROP goes (its paths, one byte a character, each ended by a zero, the list by
+ * another), and puts it on Windows Forms' clipboard. */
+#define CF_HDROP 15
+typedef void (*FilesSetProc)(const char *files);
+static FilesSetProc files_set;
+void SetClipboardFilesCallback(FilesSetProc proc) { files_set = proc; }
 static unsigned long clipboard_data;
 static int clipboard_format;
 int OpenClipboard(unsigned long hwnd) { (void)hwnd; return 1; }
 int EmptyClipboard(void) { clipboard_data = 0; clipboard_format = 0; return 1; }
-unsigned long SetClipboardData(int format, unsigned long data) { clipboard_format = format; clipboard_data = data; return data; }
+unsigned long SetClipboardData(int format, unsigned long data)
+{
+    clipboard_format = format;
+    clipboard_data = data;
+    /* DROPFILES: the paths start pFiles (its first field) bytes from the block's start */
+    if (format == CF_HDROP && data && files_set) files_set((const char *)data + *(const int *)data);
+    return data;
+}
 int CloseClipboard(void) { return 1; }
 
 /* ---------------- wininet ---------------- */

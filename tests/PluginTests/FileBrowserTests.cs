@@ -256,16 +256,26 @@ namespace PluginTests
             Key(host, Keys.Control | Keys.A);
             Assert.Equal(Items(host).Length, List(host).SelectedItems.Count);
 
-            FileBrowserTests.Select(host, "c.txt");
+            File.WriteAllText(Path.Combine(dir, "d.txt"), "");
+            Viewer(host).F_Refresh();
+            FileBrowserTests.Select(host, "c.txt", "a.log", "d.txt");
             Key(host, Keys.Control | Keys.C);
             FileBrowserTests.Open(host, Path.Combine(dir, "sub"));
             Key(host, Keys.Control | Keys.V);
-            Assert.True(File.Exists(Path.Combine(dir, "sub", "c.txt")));
+            Assert.Equal(new[] { "a.log", "c.txt", "d.txt" }, Items(host));
 
-            FileBrowserTests.Select(host, "c.txt");
+            FileBrowserTests.Select(host, "c.txt", "d.txt");
             Key(host, Keys.Delete);
             Assert.False(File.Exists(Path.Combine(dir, "sub", "c.txt")));
-            Assert.Empty(Items(host));
+            Assert.Equal(new[] { "a.log" }, Directory.GetFileSystemEntries(Path.Combine(dir, "sub")).Select(Path.GetFileName));
+
+            // an error is shown, and the program goes on
+            string shown = null;
+            Sidebar.AnswerMessage("No marked objects", "OK", text => shown = text);
+            Viewer(host).F_UnSelectAll();
+            Key(host, Keys.Delete);
+            Assert.NotNull(shown);
+            Assert.Equal(new[] { "a.log" }, Items(host));
             host.Close();
         }
 
@@ -299,6 +309,43 @@ namespace PluginTests
             Assert.True(File.Exists(Path.Combine(dir, "sub", "a.log")));
             Drop(host, Path.Combine(source, "sub"), "Create Shortcut");
             Assert.Equal(Path.Combine(source, "sub"), Run("readlink", "'" + Path.Combine(dir, "sub", "Shortcut to sub.lnk") + "'"));
+            host.Close();
+        }
+
+        [Fact]
+        public void TheFilesADragSetsOnTheNativeClipboardAreWindowsFormsFileDrop()
+        {
+            string dir = FileBrowserTests.Folder();
+            Host host = Start(dir);
+            Clipboard.Clear();
+            string[] dragged = { Path.Combine(dir, "b.txt"), Path.Combine(dir, "sub") };
+            Assert.True(ctlFileManager.JFunc.JCopyFilesToClipboard(dragged, new ctlFileManager.JFunc.POINT()));
+            Assert.Equal(dragged, (string[])Clipboard.GetDataObject().GetData(DataFormats.FileDrop));
+            host.Close();
+        }
+
+        [Fact]
+        public void TheTreeOpensAtTheCurrentFolder()
+        {
+            string dir = FileBrowserTests.Folder();
+            Host host = Start(Path.Combine(dir, "sub"));
+            Sidebar.Click(Viewer(host), "btnDrop");
+            Assert.Equal(Path.Combine(dir, "sub"), FileBrowserTests.Field<TreeView>(Viewer(host), "tvMain").SelectedNode.Tag.ToString().TrimEnd('/'));
+            Assert.Equal(Path.Combine(dir, "sub"), Viewer(host).P_CurrentFolder.TrimEnd('/'));
+            host.Close();
+        }
+
+        [Fact]
+        public void AFolderIsRenamedOnTheDesktop()
+        {
+            string desktop = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory);
+            string name = "folder-" + Guid.NewGuid().ToString("N");
+            Directory.CreateDirectory(Path.Combine(desktop, name));
+            Host host = Start(null);
+            Assert.Equal("Desktop", Viewer(host).P_CurrentFolder);
+            Sidebar.Raise(List(host), "OnAfterLabelEdit", new LabelEditEventArgs(Array.IndexOf(Items(host), name), name + "-renamed"));
+            Assert.True(Directory.Exists(Path.Combine(desktop, name + "-renamed")));
+            Directory.Delete(Path.Combine(desktop, name + "-renamed"));
             host.Close();
         }
 

@@ -17,10 +17,11 @@ namespace ctlFileManager
         }
 
         //Shell file operations
-        [DllImport("shell32.dll", SetLastError = true)]
+        [DllImport("shell32.dll", SetLastError = true, CharSet = CharSet.Unicode)]
         public static extern int SHFileOperation(ref SHFILEOPSTRUCT lpFileOp);
 
         //Read https://docs.microsoft.com/en-us/windows/win32/api/shellapi/ns-shellapi-shfileopstructa?redirectedfrom=MSDN
+        [StructLayout(LayoutKind.Sequential, CharSet = CharSet.Unicode)]
         public struct SHFILEOPSTRUCT
         {
             public IntPtr hwnd;

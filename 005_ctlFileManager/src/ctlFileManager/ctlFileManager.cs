@@ -1582,7 +1582,7 @@ namespace ctlFileManager
                     tnDrive.Expand();
                     string strPart;
                     TreeNode tnCurrent = tnDrive;
-                    string[] arrParts = strTag.Split(new char[] { '\\' });
+                    string[] arrParts = strTag.Split(new char[] { Path.DirectorySeparatorChar });
                     // Part 0 is the drive, matched above; each later part is looked up among the
                     // children of the node before it.
                     for (int i = 1; i < arrParts.Length; i++)
@@ -2127,7 +2127,7 @@ namespace ctlFileManager
                 {
                     // An empty label leaves the item as it was.
                     if (e.Label != "")
-                        dInfo.MoveTo(Path.Combine(strCurrDir, e.Label));
+                        dInfo.MoveTo(Path.Combine(dInfo.Parent.FullName, e.Label));
                 }
                 else
                 {
