@@ -36,15 +36,22 @@ Public Class PropertiesDlg
         Return CType(list.SelectedItem, PictureInList).fullname
     End Function
 
-    ''' <summary>The bitmap the desktop shows for the chosen file.</summary>
+    ''' <summary>
+    ''' The bitmap the desktop shows for the chosen file; none ("") for a file that is no picture,
+    ''' as for a wallpaper that does not exist.
+    ''' </summary>
     Private Function ActualWallpaper(ByVal path As String, ByVal desktop As Integer) As String
         If path = "" OrElse path.ToLower().EndsWith(".bmp") Then Return path
         Dim folder As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "VirtualDesktopsPanel")
         Directory.CreateDirectory(folder)
         Dim actual As String = System.IO.Path.Combine(folder, "Desktop" & desktop & ".bmp")
-        Using picture As Image = Image.FromFile(path)
-            picture.Save(actual, Imaging.ImageFormat.Bmp)
-        End Using
+        Try
+            Using picture As Image = Image.FromFile(path)
+                picture.Save(actual, Imaging.ImageFormat.Bmp)
+            End Using
+        Catch ex As OutOfMemoryException
+            Return ""
+        End Try
         Return actual
     End Function
 

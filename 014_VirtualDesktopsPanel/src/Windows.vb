@@ -1,19 +1,24 @@
 ''' <summary>
-''' The top-level windows open now, topmost first, as Window items; with includeHidden False only
-''' the visible ones, with includeUntitled False only those with a title.
+''' The top-level windows of the other programs open now, topmost first, as Window items; with
+''' includeHidden False only the visible ones, with includeUntitled False only those with a title.
+''' The program the panel runs in (the sidebar, its popups, the panel's forms) is never listed.
 ''' </summary>
 Public Class Windows
     Implements IEnumerable
 
     Private Delegate Function EnumWindowsProc(ByVal hwnd As Integer, ByVal lParam As Integer) As Boolean
     Private Declare Function EnumWindows Lib "user32" (ByVal lpEnumFunc As EnumWindowsProc, ByVal lParam As Integer) As Boolean
+    Private Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hwnd As Integer, ByRef lpdwProcessId As IntPtr) As Integer
 
     Private ReadOnly m_windows As New ArrayList
 
     Public Sub New(ByVal includeHidden As Boolean, ByVal includeUntitled As Boolean)
+        Dim ownProcess As Integer = Process.GetCurrentProcess().Id
         EnumWindows(Function(hwnd As Integer, lParam As Integer)
                         Dim win As New Window(hwnd)
-                        If (includeHidden OrElse win.Visible) AndAlso (includeUntitled OrElse win.Title <> "") Then
+                        Dim processId As IntPtr
+                        GetWindowThreadProcessId(hwnd, processId)
+                        If processId.ToInt32() <> ownProcess AndAlso (includeHidden OrElse win.Visible) AndAlso (includeUntitled OrElse win.Title <> "") Then
                             m_windows.Add(win)
                         End If
                         Return True

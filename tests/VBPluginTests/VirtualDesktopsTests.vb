@@ -86,6 +86,7 @@ Public Class VirtualDesktopsTests
         Assert.NotSame(preview, Field(Of Object)(host.Panels(0).Window, "myDesktopHandler").myBitmap1) ' the screen left is kept as desktop 1's preview
         Assert.Equal("1", Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Control Panel\Desktop").GetValue("TileWallpaper")) ' its positioning mode
         Assert.False(IsWindowVisible(window))
+        Assert.True(IsWindowVisible(host.Window.Handle)) ' the sidebar itself stays
         Sidebar.Pump(400) ' the title is drawn in red at the screen's top left
         Assert.True(RedPixels() > 0)
         Sidebar.ClickOn(Picture(host, 1))
@@ -118,6 +119,11 @@ Public Class VirtualDesktopsTests
     <Fact>
     Public Sub HoveringShowsTheDesktopsWindowsAndClickingOneBringsItToTheFront()
         Dim other As Process = Logo()
+        Dim cover As Process = Process.Start("xlogo", "-geometry 80x80+30+30 -title cover") ' another program's window over xlogo
+        For i As Integer = 0 To 100
+            If FindWindow("XLogo", "cover") <> IntPtr.Zero Then Exit For
+            Sidebar.Pump(50)
+        Next
         Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
         Dim panel As Control = host.Panels(0).Window
         Cursor.Position = panel.PointToScreen(New Drawing.Point(panel.Width \ 2, panel.Height - 3)) ' resting on the panel
@@ -128,6 +134,7 @@ Public Class VirtualDesktopsTests
         Dim popup As DetailsWnd = Assert.Single(host.Factory.OpenDetails)
         Dim windows As ListBox = Sidebar.Named(Of ListBox)(popup, "ListBox1")
         Assert.Contains("xlogo", Titles(windows))
+        Assert.DoesNotContain("Sidebar", Titles(windows)) ' only other programs' windows
         Assert.NotEqual("xlogo", Topmost())
         PressOn(windows, "xlogo")
         Assert.Equal("xlogo", Topmost())
@@ -138,6 +145,7 @@ Public Class VirtualDesktopsTests
         Sidebar.Pump(2600) ' the hide delay, then the fade
         Assert.Empty(host.Factory.OpenDetails)
         host.Close()
+        cover.Kill()
         other.Kill()
     End Sub
 
@@ -182,8 +190,12 @@ Public Class VirtualDesktopsTests
             End Using
             wallpaper.Save(blue, Imaging.ImageFormat.Png)
         End Using
+        Dim notes As String = Path.Combine(Path.GetTempPath(), "notes-" & Guid.NewGuid().ToString("N") & ".txt")
+        IO.File.WriteAllText(notes, "no picture")
         Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
         Sidebar.Properties(Of VirtualDesktopsPanel.PropertiesDlg)(host, "btnOK", Sub(dialog)
+                                                                                     Dim first As ComboBox = Sidebar.Named(Of ComboBox)(dialog, "cboWallpaper1")
+                                                                                     first.SelectedIndex = first.Items.Add(New VirtualDesktopsPanel.PictureInList(notes))
                                                                                      Dim wallpapers As ComboBox = Sidebar.Named(Of ComboBox)(dialog, "cboWallpaper2")
                                                                                      wallpapers.SelectedIndex = wallpapers.Items.Add(New VirtualDesktopsPanel.PictureInList(blue))
                                                                                      Sidebar.Named(Of TextBox)(dialog, "txtTitle2").Text = "Work"
@@ -191,6 +203,8 @@ Public Class VirtualDesktopsTests
                                                                                      Sidebar.Named(Of CheckBox)(dialog, "chkUseThumbs").Checked = True
                                                                                  End Sub)
         Assert.Equal("Work", Field(Of String)(host.Panels(0).Window, "title2"))
+        Assert.Equal("", Field(Of String)(host.Panels(0).Window, "actualWallpaper1Path")) ' a file that is no picture: no wallpaper
+        Assert.Null(Picture(host, 1).Image)
         Assert.Equal(Picture(host, 2).Size, Picture(host, 2).Image.Size) ' the thumbnail made for the box as laid out
         Sidebar.ClickOn(Picture(host, 2)) ' its wallpaper, as a bitmap, on the screen's background
         Using corner As Bitmap = FromScreen(New Rectangle(1020, 760, 1, 1))
