@@ -120,15 +120,20 @@ namespace PluginTests
             Assert.Fail("no menu item " + text);
         }
 
-        /// <summary>What the control shows on the screen, once the window has painted.</summary>
-        public static System.Drawing.Bitmap Shot(Control control)
+        /// <summary>What the screen shows in the area.</summary>
+        public static System.Drawing.Bitmap FromScreen(System.Drawing.Rectangle area)
         {
-            Pump(300);
-            System.Drawing.Rectangle area = control.RectangleToScreen(control.ClientRectangle);
             System.Drawing.Bitmap shot = new System.Drawing.Bitmap(area.Width, area.Height);
             using (System.Drawing.Graphics graphics = System.Drawing.Graphics.FromImage(shot))
                 graphics.CopyFromScreen(area.Location, System.Drawing.Point.Empty, area.Size);
             return shot;
+        }
+
+        /// <summary>What the control shows on the screen, once the window has painted.</summary>
+        public static System.Drawing.Bitmap Shot(Control control)
+        {
+            Pump(300);
+            return FromScreen(control.RectangleToScreen(control.ClientRectangle));
         }
 
         public static T Find<T>(Control root, Func<T, bool> match) where T : Control

@@ -57,16 +57,9 @@ Public Class VirtualDesktopsTests
         host.Close()
     End Sub
 
-    ''' <summary>What the screen shows in the area.</summary>
-    Private Shared Function FromScreen(ByVal area As Rectangle) As Bitmap
-        FromScreen = New Bitmap(area.Width, area.Height)
-        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(FromScreen)
-            g.CopyFromScreen(area.Location, Drawing.Point.Empty, area.Size)
-        End Using
-    End Function
-
+    ''' <summary>The red pixels at the screen's top left.</summary>
     Private Shared Function RedPixels() As Integer
-        Using screen As Bitmap = FromScreen(New Rectangle(0, 0, 200, 50))
+        Using screen As Bitmap = Sidebar.FromScreen(New Rectangle(0, 0, 200, 50))
             For x As Integer = 0 To 199
                 For y As Integer = 0 To 49
                     If screen.GetPixel(x, y).ToArgb() = Color.Red.ToArgb() Then RedPixels += 1
@@ -207,7 +200,7 @@ Public Class VirtualDesktopsTests
         Assert.Null(Picture(host, 1).Image)
         Assert.Equal(Picture(host, 2).Size, Picture(host, 2).Image.Size) ' the thumbnail made for the box as laid out
         Sidebar.ClickOn(Picture(host, 2)) ' its wallpaper, as a bitmap, on the screen's background
-        Using corner As Bitmap = FromScreen(New Rectangle(1020, 760, 1, 1))
+        Using corner As Bitmap = Sidebar.FromScreen(New Rectangle(1020, 760, 1, 1))
             Assert.Equal(Color.Blue.ToArgb(), corner.GetPixel(0, 0).ToArgb())
         End Using
         host = Sidebar.Restart(host, GetType(VirtualDesktopsPanel.Plugin))
