@@ -14,7 +14,7 @@ namespace SidebarHost
     {
         public readonly Dictionary<int, List<KeyValuePair<int, string>>> Menus = new Dictionary<int, List<KeyValuePair<int, string>>>();
         public readonly List<DetailsWnd> OpenDetails = new List<DetailsWnd>();
-        readonly Host host;
+        internal readonly Host host;
         int lastMenu = 0x1000;
 
         public ControlFactory(Host host) { this.host = host; }
@@ -372,12 +372,13 @@ namespace SidebarHost
             fade.Interval = settings.GetInt(EGlobalParam.DETAILS_HIDE_DELAY);
         }
 
-        /// <summary>Opens left of the cursor (the bar is on the right) and tells the parent.</summary>
+        /// <summary>Opens left of the sidebar's window (the bar is on the right), at the cursor's height on the screen, and tells the parent.</summary>
         public void Create(int hwndParent, int flags, ref tagPOINT pos, ref tagSIZE size)
         {
             Size = new Size(size.cx > 0 ? size.cx : 300, size.cy > 0 ? size.cy : 150);
             Point cursor = Cursor.Position;
-            Location = new Point(Math.Max(cursor.X - Width - 16, 0), Math.Max(cursor.Y - 8, 0));
+            Rectangle screen = Screen.FromPoint(cursor).WorkingArea;
+            Location = new Point(Math.Max(factory.host.Window.Left - Width, screen.Left), Math.Max(Math.Min(cursor.Y - 8, screen.Bottom - Height), screen.Top));
             factory.OpenDetails.Add(this);
             Show();
             parent.OnCreateDetailsWnd(this);

@@ -10,6 +10,21 @@ Public Class VirtualDesktopsTests
 
     Private Declare Function FindWindow Lib "user32" (ByVal className As String, ByVal windowName As String) As IntPtr
     Private Declare Function IsWindowVisible Lib "user32" (ByVal hWnd As IntPtr) As Boolean
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal display As IntPtr) As Integer
+    Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal screen As Integer, ByVal x As Integer, ByVal y As Integer, ByVal delay As IntPtr) As Integer
+    Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal button As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
+
+    ''' <summary>The mouse moved to the control's middle and clicked there by the X server, so the click lands on whatever window is on top.</summary>
+    Private Shared Sub ClickAt(ByVal control As Control)
+        Dim at As Drawing.Point = control.PointToScreen(New Drawing.Point(control.Width \ 2, control.Height \ 2))
+        Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+        XTestFakeMotionEvent(display, -1, at.X, at.Y, IntPtr.Zero)
+        XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
+        XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
+        XCloseDisplay(display)
+        Sidebar.Pump(300)
+    End Sub
 
     Private Shared Function Field(Of T)(ByVal owner As Object, ByVal name As String) As T
         Return CType(owner.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public).GetValue(owner), T)
@@ -109,6 +124,15 @@ Public Class VirtualDesktopsTests
         Return New VirtualDesktopsPanel.Windows(False, False).Cast(Of Object)().First().ToString()
     End Function
 
+    ''' <summary>The details popup, once the mouse has rested on the panel.</summary>
+    Private Shared Function DetailsPopup(ByVal host As Host) As DetailsWnd
+        For i As Integer = 0 To 60
+            If host.Factory.OpenDetails.Count > 0 Then Exit For
+            Sidebar.Pump(100) ' the hover is counted in the host's ticks against the show delay
+        Next
+        Return Assert.Single(host.Factory.OpenDetails)
+    End Function
+
     <Fact>
     Public Sub HoveringShowsTheDesktopsWindowsAndClickingOneBringsItToTheFront()
         Dim other As Process = Logo()
@@ -118,13 +142,14 @@ Public Class VirtualDesktopsTests
             Sidebar.Pump(50)
         Next
         Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
-        Dim panel As Control = host.Panels(0).Window
-        Cursor.Position = panel.PointToScreen(New Drawing.Point(panel.Width \ 2, panel.Height - 3)) ' resting on the panel
-        For i As Integer = 0 To 60
-            If host.Factory.OpenDetails.Count > 0 Then Exit For
-            Sidebar.Pump(100) ' the hover is counted in the host's ticks against the show delay
-        Next
-        Dim popup As DetailsWnd = Assert.Single(host.Factory.OpenDetails)
+        ClickAt(Picture(host, 2)) ' the mouse then rests on desktop 2's box
+        Assert.Equal(2, CurrentDesktop(host))
+        Dim popup As DetailsWnd = DetailsPopup(host)
+        Assert.False(popup.Bounds.IntersectsWith(host.Window.Bounds)) ' beside the sidebar, not over it
+        ClickAt(Picture(host, 1))
+        Assert.Equal(1, CurrentDesktop(host))
+        Assert.Empty(host.Factory.OpenDetails)
+        popup = DetailsPopup(host) ' the mouse still rests on the panel
         Dim windows As ListBox = Sidebar.Named(Of ListBox)(popup, "ListBox1")
         Assert.Contains("xlogo", Titles(windows))
         Assert.DoesNotContain("Sidebar", Titles(windows)) ' only other programs' windows
