@@ -43,9 +43,14 @@ Public Class VirtualDesktopsTests
             running.Kill()
             running.WaitForExit()
         Next
-        Dim started As Process = Process.Start("xlogo", "-geometry 80x80+20+20")
+        Return StartLogo("-geometry 80x80+20+20", "xlogo")
+    End Function
+
+    ''' <summary>Starts an xlogo with the arguments and waits for its window, titled title.</summary>
+    Private Shared Function StartLogo(ByVal arguments As String, ByVal title As String) As Process
+        Dim started As Process = Process.Start("xlogo", arguments)
         For i As Integer = 0 To 100
-            If FindWindow("XLogo", "xlogo") <> IntPtr.Zero Then Exit For
+            If FindWindow("XLogo", title) <> IntPtr.Zero Then Exit For
             Sidebar.Pump(50)
         Next
         Return started
@@ -136,11 +141,7 @@ Public Class VirtualDesktopsTests
     <Fact>
     Public Sub HoveringShowsTheDesktopsWindowsAndClickingOneBringsItToTheFront()
         Dim other As Process = Logo()
-        Dim cover As Process = Process.Start("xlogo", "-geometry 80x80+30+30 -title cover") ' another program's window over xlogo
-        For i As Integer = 0 To 100
-            If FindWindow("XLogo", "cover") <> IntPtr.Zero Then Exit For
-            Sidebar.Pump(50)
-        Next
+        Dim cover As Process = StartLogo("-geometry 80x80+30+30 -title cover", "cover") ' another program's window over xlogo
         Dim host As Host = Sidebar.Start(Sidebar.NewSettings(), GetType(VirtualDesktopsPanel.Plugin))
         ClickAt(Picture(host, 2)) ' the mouse then rests on desktop 2's box
         Assert.Equal(2, CurrentDesktop(host))
