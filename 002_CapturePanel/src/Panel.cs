@@ -408,6 +408,7 @@ namespace CapturePanel
 						Win32.SetWindowPos(capturedWindow, IntPtr.Zero, 0, capturedWindowY, this.Width, this.Height - capturedWindowY, 0);
 				}
 			}
+			wfd.Dispose();
 		}
 
 		/// <summary>

@@ -85,7 +85,7 @@ namespace CapturePanel
 		[DllImport("user32.dll")]
 		public static extern uint GetWindowThreadProcessId(IntPtr hWnd, out IntPtr lpdwProcessId);
 		[DllImport("psapi.dll")]
-		public static extern bool GetProcessImageFileName(IntPtr hProcess, out string lpImageFileName, IntPtr nSize);
+		public static extern bool GetProcessImageFileName(IntPtr hProcess, StringBuilder lpImageFileName, uint nSize);
 		[DllImport("user32.dll")]
 		public static extern IntPtr SetCapture(IntPtr hWnd);
 		[DllImport("user32.dll")]
@@ -107,6 +107,8 @@ namespace CapturePanel
 		public static extern IntPtr SelectObject(IntPtr hdc, IntPtr hgdiobj);
 		[DllImport("gdi32.dll")]
 		public static extern IntPtr CreatePen(int fnPenStyle, int nWidth, uint crColor);
+		[DllImport("gdi32.dll")]
+		public static extern bool DeleteObject(IntPtr hObject);
 		[DllImport("gdi32.dll")]
 		public static extern IntPtr GetStockObject(int fnObject);
 		[DllImport("user32.dll")]

@@ -801,6 +801,7 @@ namespace CapturePanel
 			//restore states
 			Win32.SelectObject(dc, hPenOld);
 			Win32.SelectObject(dc, hBrushOld);
+			Win32.DeleteObject(hPen);
 			Win32.ReleaseDC(hWnd, dc);
 		}
 
@@ -821,7 +822,15 @@ namespace CapturePanel
             else
             {
                 Process process = Process.GetProcessById(processID.ToInt32());
-                fileName = process.MainModule.FileName;
+                // The main module of a process this one may not read gives an empty file name.
+                try
+                {
+                    fileName = process.MainModule.FileName;
+                }
+                catch(Win32Exception)
+                {
+                    fileName = "";
+                }
                 processName = process.ProcessName;
             }
 			this.txtFileName.Text = fileName;
@@ -989,6 +998,7 @@ namespace CapturePanel
             // restores both.
             this.Cursor = new Cursor(stream);
             stream = assembly.GetManifestResourceStream("CapturePanel.findere.bmp");
+            this.finderPicture.BackgroundImage.Dispose();
             this.finderPicture.BackgroundImage = new Bitmap(stream);
         }
 
@@ -1001,9 +1011,12 @@ namespace CapturePanel
                 // highlights a window.
                 this.searching = false;
                 this.Capture = false;
+                Cursor bullsEye = this.Cursor;
                 this.Cursor = Cursors.Default;
+                bullsEye.Dispose();
                 Assembly assembly = this.GetType().Assembly;
                 Stream stream = assembly.GetManifestResourceStream("CapturePanel.finderf.bmp");
+                this.finderPicture.BackgroundImage.Dispose();
                 this.finderPicture.BackgroundImage = new Bitmap(stream);
                 // Repaints the last found window to remove the frame left on it.
                 this.RefreshWindow(this.foundWindow);

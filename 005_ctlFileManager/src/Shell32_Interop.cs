@@ -1,5 +1,6 @@
 using System;
 using System.Runtime.InteropServices;
+using System.Text;
 using System.Windows.Forms;
 
 /// <summary>
@@ -116,9 +117,9 @@ public interface IShellFolder
     [PreserveSig]
     Int32 CompareIDs(Int32 lparam, IntPtr idList1, IntPtr idList2);
     [PreserveSig]
-    Int32 CreateViewObject(IntPtr hWnd, REFIID riid, IntPtr pVoid);
+    Int32 CreateViewObject(IntPtr hWnd, ref REFIID riid, out IntPtr pVoid);
     [PreserveSig]
-    Int32 GetAttributesOf(Int32 count, ref IntPtr idList, out GetAttributeOfFlags attributes);
+    Int32 GetAttributesOf(Int32 count, ref IntPtr idList, ref GetAttributeOfFlags attributes);
     /// <summary>
     /// Used to obtain an IContextMenu for cidl items whose pointers start at apidl.
     /// </summary>
@@ -132,10 +133,9 @@ public interface IShellFolder
 }
 
 /// <summary>
-/// Values for QueryContextMenu. Native code takes a 32-bit UINT, so the long base type changes the
-/// argument size passed in the call.
+/// Values for QueryContextMenu. Native code takes a 32-bit UINT, as the uint base type passes it.
 /// </summary>
-public enum QueryContextMenuFlags : long
+public enum QueryContextMenuFlags : uint
 {
     CMF_NORMAL = 0x00000000,
     CMF_DEFAULTONLY = 0x00000001,
@@ -164,7 +164,7 @@ public interface IContextMenu
     [PreserveSig]
     Int32 InvokeCommand(ref CMINVOKECOMMANDINFO ici);
     [PreserveSig]
-    Int32 GetCommandString(int idCommand, int type, int reserved, string commandName, int cchMax);
+    Int32 GetCommandString(IntPtr idCommand, int type, IntPtr reserved, StringBuilder commandName, int cchMax);
 }
 
 /// <summary>
@@ -214,7 +214,7 @@ public interface IEnumIDList
 /// single name.
 /// </summary>
 [Flags]
-public enum GetAttributeOfFlags : long
+public enum GetAttributeOfFlags : uint
 {
     DROPEFFECT_NONE = 0, //The drop target cannot accept the dropped data.
     DROPEFFECT_COPY = 1, //Drop results in a copy.
@@ -232,7 +232,7 @@ public enum GetAttributeOfFlags : long
     SFGAO_LINK = 0x00010000, //Shortcut (link)
     SFGAO_SHARE = 0x00020000, //Shared
     SFGAO_READONLY = 0x00040000, //Read-only
-    SFGAO_GHOSTED = 0x00080000, //Ghosted icon
+    SFGAO_GHOSTED = 0x00008000, //Ghosted icon
     SFGAO_HIDDEN = 0x00080000, //Hidden object
     SFGAO_DISPLAYATTRMASK = 0x000F0000,
     SFGAO_FILESYSANCESTOR = 0x10000000, //May contain children with SFGAO_FILESYSTEM

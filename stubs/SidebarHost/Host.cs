@@ -83,23 +83,23 @@ namespace SidebarHost
             upTime.RawValue = (long)double.Parse(seconds, System.Globalization.CultureInfo.InvariantCulture);
         }
 
-        delegate void FilesSet(IntPtr files);
+        delegate void FilesSet(IntPtr files, bool wide);
 
         [System.Runtime.InteropServices.DllImport("user32.dll")]
         static extern void SetClipboardFilesCallback(FilesSet callback);
 
         /// <summary>
         /// Windows has one clipboard: the files a plug-in sets as CF_HDROP through the win32
-        /// stand-in (one byte a character, each path ended by a zero, the list by another) go on
-        /// Windows Forms' clipboard as a FileDrop.
+        /// stand-in (UTF-16 when wide, else one byte a character, each path ended by a zero, the
+        /// list by another) go on Windows Forms' clipboard as a FileDrop.
         /// </summary>
-        static readonly FilesSet filesSet = delegate(IntPtr files)
+        static readonly FilesSet filesSet = delegate(IntPtr files, bool wide)
         {
             List<string> paths = new List<string>();
-            for (string path = ""; ; files += 1)
+            for (string path = ""; ; files += wide ? 2 : 1)
             {
-                byte character = System.Runtime.InteropServices.Marshal.ReadByte(files);
-                if (character != 0) path += (char)character;
+                char character = wide ? (char)System.Runtime.InteropServices.Marshal.ReadInt16(files) : (char)System.Runtime.InteropServices.Marshal.ReadByte(files);
+                if (character != 0) path += character;
                 else if (path == "") break;
                 else { paths.Add(path); path = ""; }
             }

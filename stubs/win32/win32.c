@@ -532,6 +532,7 @@ void *CreatePen(int style, int width, unsigned int color)
 }
 
 void *GetStockObject(int which) { return which == 5 ? &null_brush : NULL; } /* NULL_BRUSH */
+int DeleteObject(GDIOBJ *obj) { if (!obj || obj == &null_brush) return 0; free(obj); return 1; }
 
 void *SelectObject(HDC_ *dc, GDIOBJ *obj)
 {
@@ -933,10 +934,10 @@ int MessageBeep(int type)
 
 /* The native clipboard is the program's own; it holds what was last set. Windows has one
  * clipboard for native and Windows Forms code alike: the host program registers where a list of
- * files set as CF_HDROP goes (its paths, one byte a character, each ended by a zero, the list by
- * another), and puts it on Windows Forms' clipboard. */
+ * files set as CF_HDROP goes (its paths, each ended by a zero, the list by another; UTF-16 when
+ * the DROPFILES' fWide is set, else one byte a character), and puts it on Windows Forms' clipboard. */
 #define CF_HDROP 15
-typedef void (*FilesSetProc)(const char *files);
+typedef void (*FilesSetProc)(const char *files, int wide);
 static FilesSetProc files_set;
 void SetClipboardFilesCallback(FilesSetProc proc) { files_set = proc; }
 static unsigned long clipboard_data;
@@ -947,8 +948,9 @@ unsigned long SetClipboardData(int format, unsigned long data)
 {
     clipboard_format = format;
     clipboard_data = data;
-    /* DROPFILES: the paths start pFiles (its first field) bytes from the block's start */
-    if (format == CF_HDROP && data && files_set) files_set((const char *)data + *(const int *)data);
+    /* DROPFILES: the paths start pFiles (its first field) bytes from the block's start; fWide is
+     * its fifth 32-bit field */
+    if (format == CF_HDROP && data && files_set) files_set((const char *)data + *(const int *)data, ((const int *)data)[4]);
     return data;
 }
 int CloseClipboard(void) { return 1; }

@@ -220,8 +220,17 @@ namespace PluginTests
             for (int i = 0; i < 40 && !File.Exists(marker); i++) Sidebar.Pump(50);
             Assert.True(File.Exists(marker));
 
-            Viewer(host).P_CurrentFolder = "My Computer";
+            string error = null;
+            Timer answer = Sidebar.AnswerMessage("", "OK", text => error = text);
+            path.Text = "my computer";
+            Sidebar.Raise(path, "OnKeyUp", new KeyEventArgs(Keys.Enter));
+            answer.Dispose();
+            Assert.Null(error);
+            Assert.Equal("My Computer", Viewer(host).P_CurrentFolder);
             Assert.Contains("/", List(host).Items.Cast<ListViewItem>().Select(i => i.Tag.ToString()));
+            Clipboard.SetDataObject(new DataObject(DataFormats.FileDrop, new[] { Path.Combine(dir, "b.txt") }), true);
+            Key(host, Keys.Control | Keys.V);
+            Assert.False(File.Exists("My Computer") || Directory.Exists("My Computer"));
             host.Close();
         }
 
@@ -309,6 +318,17 @@ namespace PluginTests
             Assert.True(File.Exists(Path.Combine(dir, "sub", "a.log")));
             Drop(host, Path.Combine(source, "sub"), "Create Shortcut");
             Assert.Equal(Path.Combine(source, "sub"), Run("readlink", "'" + Path.Combine(dir, "sub", "Shortcut to sub.lnk") + "'"));
+
+            FileBrowserTests.Open(host, dir);
+            System.Drawing.Rectangle sub = List(host).Items.Cast<ListViewItem>().Single(i => i.Text == "sub").Bounds;
+            foreach (System.Drawing.Point over in new[] { sub.Location + new System.Drawing.Size(sub.Width / 2, sub.Height / 2), new System.Drawing.Point(List(host).ClientSize.Width - 5, List(host).ClientSize.Height - 5) })
+            {
+                System.Drawing.Point screen = List(host).PointToScreen(over);
+                Sidebar.Raise(List(host), "OnDragOver", new DragEventArgs(new DataObject(), 0, screen.X, screen.Y, DragDropEffects.All, DragDropEffects.Copy));
+            }
+            File.WriteAllText(Path.Combine(source, "c.txt"), "c");
+            Drop(host, Path.Combine(source, "c.txt"), "Copy");
+            Assert.True(File.Exists(Path.Combine(dir, "c.txt")) && !File.Exists(Path.Combine(dir, "sub", "c.txt")));
             host.Close();
         }
 
@@ -318,7 +338,7 @@ namespace PluginTests
             string dir = FileBrowserTests.Folder();
             Host host = Start(dir);
             Clipboard.Clear();
-            string[] dragged = { Path.Combine(dir, "b.txt"), Path.Combine(dir, "sub") };
+            string[] dragged = { Path.Combine(dir, "b.txt"), Path.Combine(dir, "sub"), Path.Combine(dir, "Заметки.txt") };
             Assert.True(ctlFileManager.JFunc.JCopyFilesToClipboard(dragged, new ctlFileManager.JFunc.POINT()));
             Assert.Equal(dragged, (string[])Clipboard.GetDataObject().GetData(DataFormats.FileDrop));
             host.Close();
@@ -332,6 +352,10 @@ namespace PluginTests
             Sidebar.Click(Viewer(host), "btnDrop");
             Assert.Equal(Path.Combine(dir, "sub"), FileBrowserTests.Field<TreeView>(Viewer(host), "tvMain").SelectedNode.Tag.ToString().TrimEnd('/'));
             Assert.Equal(Path.Combine(dir, "sub"), Viewer(host).P_CurrentFolder.TrimEnd('/'));
+            Sidebar.Click(Viewer(host), "btnDrop");
+            FileBrowserTests.Open(host, dir + "//sub");
+            Sidebar.Click(Viewer(host), "btnDrop");
+            Assert.NotNull(FileBrowserTests.Field<TreeView>(Viewer(host), "tvMain").SelectedNode);
             host.Close();
         }
 

@@ -47,8 +47,8 @@ namespace PluginTests
             do { Application.DoEvents(); System.Threading.Thread.Sleep(5); } while (DateTime.Now < end);
         }
 
-        /// <summary>Once a form that matches is shown (a modal dialog or message box), acts on it.</summary>
-        public static void WhenShown(Func<Form, bool> match, Action<Form> act)
+        /// <summary>Once a form that matches is shown (a modal dialog or message box), acts on it; disposing the timer stops the wait.</summary>
+        public static Timer WhenShown(Func<Form, bool> match, Action<Form> act)
         {
             Timer timer = new Timer { Interval = 50 };
             timer.Tick += delegate
@@ -57,6 +57,7 @@ namespace PluginTests
                     if (form.Visible && match(form)) { timer.Dispose(); act(form); return; }
             };
             timer.Start();
+            return timer;
         }
 
         public static void WhenShown<T>(Action<T> act) where T : Form
@@ -72,9 +73,9 @@ namespace PluginTests
         }
 
         /// <summary>Answers the message box that shows text by clicking its button named answer.</summary>
-        public static void AnswerMessage(string text, string answer, Action<string> seen = null)
+        public static Timer AnswerMessage(string text, string answer, Action<string> seen = null)
         {
-            WhenShown(form => form.GetType().Name == "MessageBoxForm" && Texts(form).Contains(text), form =>
+            return WhenShown(form => form.GetType().Name == "MessageBoxForm" && Texts(form).Contains(text), form =>
             {
                 if (seen != null) seen(Texts(form));
                 Click(form, answer);

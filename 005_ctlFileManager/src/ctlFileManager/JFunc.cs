@@ -150,9 +150,9 @@ namespace ctlFileManager
         }
 
         /// <summary>
-        /// Builds a CF_HDROP block: a DROPFILES header followed by the paths, each ending in one
-        /// zero byte, with one more zero at the end. Example: "C:\a.txt" and "C:\b" need 9 + 5 + 1
-        /// = 15 bytes after the header.
+        /// Builds a CF_HDROP block: a DROPFILES header followed by the paths in UTF-16, each ending
+        /// in one zero character, with one more zero at the end. Example: "C:\a.txt" and "C:\b" need
+        /// (9 + 5 + 1) * 2 = 30 bytes after the header.
         /// </summary>
         public static bool JCopyFilesToClipboard(string[] strFiles, POINT pt)
         {
@@ -167,15 +167,15 @@ namespace ctlFileManager
                 intLen += strFiles[intFiles].Length + 1;
 
             intLen += 1;
+            intLen *= 2;
 
             clipbuffer = new byte[intLen];
 
             for (intFiles = 0; intFiles <= strFiles.GetUpperBound(0); intFiles++)
             {
-                for (int i = 0; i < strFiles[intFiles].Length; i++)
-                    clipbuffer[intPos++] = (byte)strFiles[intFiles][i];
+                intPos += System.Text.Encoding.Unicode.GetBytes(strFiles[intFiles], 0, strFiles[intFiles].Length, clipbuffer, intPos);
 
-                clipbuffer[intPos++] = 0;
+                intPos += 2;
             }
             clipbuffer[intPos++] = 0;
 
@@ -191,14 +191,17 @@ namespace ctlFileManager
             df.pFiles = Marshal.SizeOf(df);
             df.pt = pt;
             df.fNC = false;
-            df.fWide = 0;
+            df.fWide = 1;
 
             Marshal.StructureToPtr(df, hGlobal, true);
             IntPtr strPtr = new IntPtr(hGlobal.ToInt64() + Marshal.SizeOf(df));
             Marshal.Copy(clipbuffer, 0, strPtr, intLen);
 
             if (!OpenClipboard(IntPtr.Zero))
+            {
+                Marshal.FreeHGlobal(hGlobal);
                 return false;
+            }
 
             EmptyClipboard();
 
@@ -375,6 +378,7 @@ namespace ctlFileManager
 
                 string strName = RegKey.GetValue("").ToString();
 
+                RegKey.Close();
                 RegKey = RegCRoot.OpenSubKey(strName);
 
                 string strReturn = RegKey.GetValue("").ToString();

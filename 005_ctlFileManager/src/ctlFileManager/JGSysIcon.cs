@@ -39,6 +39,9 @@ namespace ctlFileManager
         [DllImport("user32.dll", SetLastError = true)]
         public static extern int SendMessage(IntPtr hwnd, uint Msg, int wParam, IntPtr lParam);
 
+        [DllImport("user32.dll")]
+        public static extern bool DestroyIcon(IntPtr hIcon);
+
         [DllImport("shell32.dll", SetLastError = true)]
         public static extern int SHGetFileInfo(string pszPath, int dwFileAttributes, ref SHFILEINFO psfi, int cbFileInfo, int uFlags);
         /// <summary>
@@ -84,8 +87,8 @@ namespace ctlFileManager
         public const int LvmSetImageList = LvmFirst + 3;
 
         /// <summary>
-        /// Holds the icon handle from the most recent successful lookup, of either size. Each
-        /// lookup overwrites it.
+        /// Holds the icon handle from the most recent lookup, of either size, or zero when it
+        /// failed. Each lookup destroys the icon before it and overwrites it.
         /// </summary>
         public static IntPtr mipSmallIcon;
         public static IntPtr mipLargeIcon;
@@ -161,7 +164,7 @@ namespace ctlFileManager
 
         /// <summary>
         /// Returns the shell icon index, or -1 with an empty description if the shell lookup fails.
-        /// On success it also stores hIcon in mipSmallIcon.
+        /// It also stores hIcon in mipSmallIcon, zero on failure.
         /// </summary>
         private static int GetSystemImageIndex(int intImageSize, string strFilename, int intAttributes, bool blnOpenIcon, bool blnSelectedIcon, out string strDescription)
         {
@@ -199,6 +202,9 @@ namespace ctlFileManager
             SHFILEINFO shinfo = new SHFILEINFO();
             // A zero return means failure, and shinfo is then not read.
             int lngSuccess = SHGetFileInfo(strFilename, intAttributes, ref shinfo, Marshal.SizeOf(shinfo), intSHGFIFlags);
+            if (JGSysIcon.mipSmallIcon != IntPtr.Zero)
+                DestroyIcon(JGSysIcon.mipSmallIcon);
+            JGSysIcon.mipSmallIcon = IntPtr.Zero;
 
             if (lngSuccess != 0)
             {

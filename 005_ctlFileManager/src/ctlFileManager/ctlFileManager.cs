@@ -563,8 +563,12 @@ namespace ctlFileManager
             JGInput infrm = new JGInput("Create New Folder", "Enter name of folder to create in " + strRoot, "");
             if (infrm.ShowDialog(this) != System.Windows.Forms.DialogResult.OK)
                 return;
-            // The name comes from the dialog unchecked; Path.Combine throws on invalid path
-            // characters.
+            // A name with characters invalid in a path, on which Path.Combine throws, is refused.
+            if (infrm.Result.IndexOfAny(Path.GetInvalidPathChars()) >= 0)
+            {
+                PSetMessage("Invalid folder name: " + infrm.Result, true);
+                return;
+            }
             strDest = Path.Combine(strRoot, infrm.Result);
             dInfo = new DirectoryInfo(strDest);
             if (dInfo.Exists)
@@ -614,7 +618,7 @@ namespace ctlFileManager
                         oST = oShell.CreateShortcut(strDestRoot + "\\Shortcut to " + dInfo.Name + ".lnk") as IWshRuntimeLibrary.IWshShortcut_Class;
                         oST.Description = "Shortcut to " + dInfo.Name;
                         oST.TargetPath = dInfo.FullName;
-                        oST.IconLocation = strDest + ", 0";
+                        oST.IconLocation = dInfo.FullName + ", 0";
                         oST.Save();
                     }
                     else
@@ -632,7 +636,7 @@ namespace ctlFileManager
                             oST.TargetPath = fInfo.FullName;
 
                             // assign the icon of the target file to the shortcut
-                            oST.IconLocation = strDest + ", 0";
+                            oST.IconLocation = fInfo.FullName + ", 0";
                             oST.Save();
                         }
                     }
@@ -658,6 +662,9 @@ namespace ctlFileManager
         }
         private void PDeleteMarkedFiles()
         {
+            // The My Computer view lists drives, which are never sent to the recycler.
+            if (m_strCurrentFolder == "My Computer")
+                return;
             string[] strFiles = PGetSelectedItemsPaths();
             if (strFiles == null)
                 PSetMessage("No marked objects to delete", true);
@@ -674,7 +681,8 @@ namespace ctlFileManager
         private void PPasteFromClipboard()
         {
             IDataObject d = Clipboard.GetDataObject();
-            if (!d.GetDataPresent(DataFormats.FileDrop))
+            // My Computer is no folder to paste into, as its disabled Paste button shows.
+            if (!d.GetDataPresent(DataFormats.FileDrop) || m_strCurrentFolder == "My Computer")
                 return;
             JFunc.SHFILEOPSTRUCT fileop;
             fileop = new JFunc.SHFILEOPSTRUCT();
@@ -1585,7 +1593,7 @@ namespace ctlFileManager
                     string[] arrParts = strTag.Split(new char[] { Path.DirectorySeparatorChar });
                     // Part 0 is the drive, matched above; each later part is looked up among the
                     // children of the node before it.
-                    for (int i = 1; i < arrParts.Length; i++)
+                    for (int i = 1; i < arrParts.Length && tnCurrent != null; i++)
                     {
                         strPart = arrParts[i];
                         tnCurrent = PSearchTV(tnCurrent.Nodes, strPart);
@@ -2201,6 +2209,7 @@ namespace ctlFileManager
             if (m_lviPrevious != null)
                 m_lviPrevious.Selected = false;
             m_lviPrevious = null;
+            m_lviCurrent = null;
         }
         private void lvMain_DragOver(System.Object sender, System.Windows.Forms.DragEventArgs e)
         {
@@ -2217,6 +2226,9 @@ namespace ctlFileManager
                     if (position.X < this.lvMain.ClientSize.Width)
                     {
                         lvItem = this.lvMain.GetItemAt(position.X, position.Y);
+                        // Over empty space the drop goes to the current folder again.
+                        if (lvItem == null)
+                            lvMain_DragLeave(sender, e);
                         if (lvItem != null && lvItem != m_lviPrevious)
                         {
                             strTag = lvItem.Tag.ToString();
@@ -2448,6 +2460,11 @@ namespace ctlFileManager
                 || txtCurrentFolder.Text.ToLower() == "desktop"
                 || Directory.Exists(txtCurrentFolder.Text))
             {
+                // A pseudo-path is shown under its own name, which the rest of the control compares.
+                if (txtCurrentFolder.Text.ToLower() == "my computer")
+                    txtCurrentFolder.Text = "My Computer";
+                else if (txtCurrentFolder.Text.ToLower() == "desktop")
+                    txtCurrentFolder.Text = "Desktop";
                 PHideTreeView();
                 PShowFiles(txtCurrentFolder.Text, true);
             }
