@@ -97,12 +97,12 @@ Public Class About
             strEmail = "mailto:" & strEmail
         End If
         If Subject <> "" Then
-            strEmail = strEmail & "?subject=" & Subject
+            strEmail = strEmail & "?subject=" & Uri.EscapeDataString(Subject)
         End If
         If Body <> "" Then
             ' The body joins with & after a subject, otherwise with ?, e.g.
             ' mailto:a?subject=Hi&body=x.
-            strEmail = strEmail & IIf(Subject = "", "?", "&") & "body=" & Body
+            strEmail = strEmail & IIf(Subject = "", "?", "&") & "body=" & Uri.EscapeDataString(Body)
         End If
 
         Try

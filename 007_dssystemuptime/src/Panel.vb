@@ -335,7 +335,7 @@ Public Class Panel
             ' Fractional seconds become the millisecond part. For example, 93784.5 seconds gives 1
             ' day, 2 hours, 3 minutes, 4 seconds and 500 milliseconds.
             ts = TimeSpan.FromSeconds(pc.NextValue())
-            pc = Nothing
+            pc.Dispose()
 
             days = ts.Days.ToString
             ' Hours, minutes and seconds are padded below to 2 digits and milliseconds to 3. For

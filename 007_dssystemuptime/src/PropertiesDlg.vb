@@ -177,18 +177,20 @@ Public Class PropertiesDlg
             ' CounterLib.dll is loaded from the folder holding this assembly.
             Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(ImagesPath & "CounterLib.dll")
             ' The resource name is built from the item text, so "n03" reads "CounterLib.n03.gif".
-            ' A missing resource keeps the previous preview.
+            ' A missing resource keeps the previous preview. The bitmap reads its stream for as long as
+            ' it is shown, so the stream stays open; the preview before it is disposed.
             Dim strm As System.IO.Stream = asm.GetManifestResourceStream("CounterLib." & str & ".gif")
             If strm IsNot Nothing Then
                 Try
+                    Dim previous As Image = picView.Image
                     picView.Image = New Bitmap(strm)
+                    If previous IsNot Nothing Then previous.Dispose()
                 Catch ex As Exception
+                    strm.Close()
                     Dim dlg As New ZenrodorSucks
                     dlg.Report = ex.ToString
                     dlg.ShowDialog()
                     dlg = Nothing
-                Finally
-                    strm.Close()
                 End Try
             End If
         End If

@@ -58,10 +58,10 @@ Public Class ZenrodorSucks
             strEmail = "mailto:" & strEmail
         End If
         If Subject <> "" Then
-            strEmail = strEmail & "?subject=" & Subject
+            strEmail = strEmail & "?subject=" & Uri.EscapeDataString(Subject)
         End If
         If Body <> "" Then
-            strEmail = strEmail & IIf(Subject = "", "?", "&") & "body=" & Body
+            strEmail = strEmail & IIf(Subject = "", "?", "&") & "body=" & Uri.EscapeDataString(Body)
         End If
 
         Try

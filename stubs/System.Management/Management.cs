@@ -72,13 +72,15 @@ namespace System.Management
                 if (nic.NetworkInterfaceType == NetworkInterfaceType.Loopback) continue;
                 IPInterfaceProperties ip = nic.GetIPProperties();
                 UnicastIPAddressInformation[] addresses = ip.UnicastAddresses.Where(a => a.Address.AddressFamily == AddressFamily.InterNetwork).ToArray();
+                // As on Windows, the IPv6 addresses follow the IPv4 ones, their subnets given as prefix lengths.
+                IPAddress[] addresses6 = ip.UnicastAddresses.Where(a => a.Address.AddressFamily == AddressFamily.InterNetworkV6).Select(a => new IPAddress(a.Address.GetAddressBytes())).ToArray();
                 byte[] mac = nic.GetPhysicalAddress().GetAddressBytes();
                 ManagementObject row = new ManagementObject();
                 row["Caption"] = string.Format("[{0:D8}] {1}", rows.Count + 1, nic.Description);
                 row["Description"] = nic.Description;
                 row["IPEnabled"] = nic.OperationalStatus == OperationalStatus.Up && addresses.Length > 0;
-                row["IPAddress"] = OrNull(addresses.Select(a => a.Address.ToString()));
-                row["IPSubnet"] = OrNull(addresses.Select(a => a.IPv4Mask == null ? "" : a.IPv4Mask.ToString()));
+                row["IPAddress"] = OrNull(addresses.Select(a => a.Address.ToString()).Concat(addresses6.Select(a => a.ToString())));
+                row["IPSubnet"] = OrNull(addresses.Select(a => a.IPv4Mask == null ? "" : a.IPv4Mask.ToString()).Concat(addresses6.Select(PrefixLength)));
                 row["DefaultIPGateway"] = OrNull(ip.GatewayAddresses.Select(g => g.Address.ToString()));
                 row["DNSServerSearchOrder"] = OrNull(ip.DnsAddresses.Where(a => a.AddressFamily == AddressFamily.InterNetwork).Select(a => a.ToString()));
                 row["MACAddress"] = mac.Length == 0 ? null : string.Join(":", mac.Select(b => b.ToString("X2")));
@@ -87,6 +89,14 @@ namespace System.Management
                 rows.Add(row);
             }
             return rows;
+        }
+
+        /// <summary>The prefix length of an IPv6 address, from the kernel's list of them (Mono's PrefixLength is not implemented).</summary>
+        static string PrefixLength(IPAddress address)
+        {
+            string hex = string.Concat(address.GetAddressBytes().Select(b => b.ToString("x2")));
+            string[] fields = File.Exists("/proc/net/if_inet6") ? File.ReadAllLines("/proc/net/if_inet6").Select(l => l.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries)).FirstOrDefault(f => f[0] == hex) : null;
+            return fields == null ? "" : Convert.ToInt32(fields[2], 16).ToString();
         }
 
         /// <summary>One active row per interface that /proc/net/wireless lists: its signal level (dBm) or its SSID.</summary>

@@ -345,6 +345,12 @@ namespace PluginTests
         }
 
         [Fact]
+        public void SizesAboveATerabyteShowInTerabytes()
+        {
+            Assert.Equal("2.0 TB", ctlFileManager.JFunc.JFormatSize(2.0 * 1024 * 1024 * 1024 * 1024, ctlFileManager.JFunc.JGSizes.lowest));
+        }
+
+        [Fact]
         public void TheTreeOpensAtTheCurrentFolder()
         {
             string dir = FileBrowserTests.Folder();

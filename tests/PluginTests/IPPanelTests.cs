@@ -29,10 +29,10 @@ namespace PluginTests
             return host;
         }
 
-        static string FirstAdapter()
+        static string FirstAdapter(string property = "Caption")
         {
             foreach (System.Management.ManagementObject adapter in new System.Management.ManagementObjectSearcher("SELECT * FROM Win32_NetworkAdapterConfiguration WHERE IPEnabled = 'TRUE'").Get())
-                return (string)adapter["Caption"];
+                return adapter[property] is string[] values ? string.Join(", ", values) : (string)adapter[property];
             return null;
         }
 
@@ -54,7 +54,8 @@ namespace PluginTests
             Assert.NotNull(caption);
             Assert.Equal("cap\n" + caption.Substring(caption.IndexOf("] ") + 2) + "  " + caption.Substring(0, caption.IndexOf("]") + 1), Row(host, 3).Text);
             Assert.Equal("hn\n" + Dns.GetHostName(), Row(host, 4).Text);
-            Assert.NotNull(Row(host, 10)); // the adapter's IP
+            Assert.Equal("naip\n" + FirstAdapter("IPAddress"), Row(host, 10).Text); // all the adapter's addresses, IPv6 too
+            Assert.Equal("sn\n" + FirstAdapter("IPSubnet"), Row(host, 6).Text);
             host.Tick();
             Assert.True(host.Panels[0].Holder.Height >= List(host).GetFitHeight(host.Panels[0].Holder.Width));
             host.Close();
@@ -83,6 +84,15 @@ namespace PluginTests
             TextDetailsWnd details = (TextDetailsWnd)Assert.Single(host.Factory.OpenDetails);
             Assert.Equal(FirstAdapter(), details.Caption.Text);
             Assert.Contains("hn" + Dns.GetHostName(), details.Body.Text);
+            Assert.Contains("naip" + FirstAdapter("IPAddress"), details.Body.Text);
+
+            // a line switched off since the popup before is gone from the next one
+            Sidebar.Properties<IPPanel.CPropertiesDlg>(host, "OK", dialog => dialog.chn = false);
+            host.Factory.HideAllDetails();
+            List(host).Hover(Row(host, 3));
+            Sidebar.Pump(800);
+            details = (TextDetailsWnd)Assert.Single(host.Factory.OpenDetails);
+            Assert.DoesNotContain("hn" + Dns.GetHostName(), details.Body.Text);
             host.Close();
         }
 

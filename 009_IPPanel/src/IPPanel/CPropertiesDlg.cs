@@ -852,132 +852,132 @@ namespace IPPanel
 		public bool cde
 		{
 			get	{ return chde.Checked; }
-			set	{ if (value) chde.Checked=true; else chde.Checked=true; 	}
+			set	{ if (value) chde.Checked=true; else chde.Checked=false; 	}
 		}
 		public bool cg2
 		{
 			get	{ return chg2.Checked; }
-			set	{ if (value) chg2.Checked=true; else chg2.Checked=true; 	}
+			set	{ if (value) chg2.Checked=true; else chg2.Checked=false; 	}
 		}
 		public bool cg
 		{
 			get	{ return chg.Checked; }
-			set	{ if (value) chg.Checked=true; else chg.Checked=true; 	}
+			set	{ if (value) chg.Checked=true; else chg.Checked=false; 	}
 		}
 		public bool nadee
 		{
 			get	{ return nade.Checked; }
-			set	{ if (value) nade.Checked=false; else nade.Checked=false; 	}
+			set	{ if (value) nade.Checked=true; else nade.Checked=false; 	}
 		}
 		public bool cip
 		{
 			get { return chip.Checked; }
-			set	{ if (value) chip.Checked=true; else chip.Checked=true;	}
+			set	{ if (value) chip.Checked=true; else chip.Checked=false;	}
 		}
 		public bool ceip
 		{
 			get	{ return cheip.Checked; }
-			set	{ if (value) cheip.Checked=true; else cheip.Checked=true; 	}
+			set	{ if (value) cheip.Checked=true; else cheip.Checked=false; 	}
 		}
 		public bool cphip
 		{
 			get	{ return chphip.Checked; }
-			set	{ if (value) chphip.Checked=true; else chphip.Checked=true; 	}
+			set	{ if (value) chphip.Checked=true; else chphip.Checked=false; 	}
 		}
 		public bool ccap
 		{
 			get	{ return chcap.Checked; }
-			set	{ if (value) chcap.Checked=true; else chcap.Checked=true; 	}
+			set	{ if (value) chcap.Checked=true; else chcap.Checked=false; 	}
 		}
 		public bool cnaip
 		{
 			get { return chnaip.Checked; }
-			set	{ if (value) chnaip.Checked=true; else chnaip.Checked=true;	}
+			set	{ if (value) chnaip.Checked=true; else chnaip.Checked=false;	}
 		}
 		public bool chn
 		{
 			get	{ return chhn.Checked; }
-			set	{ if (value) chhn.Checked=true; else chhn.Checked=true; 	}
+			set	{ if (value) chhn.Checked=true; else chhn.Checked=false; 	}
 		}
 		public bool cdsn
 		{
 			get	{ return chdsn.Checked; }
-			set	{ if (value) chdsn.Checked=true; else chdsn.Checked=true; 	}
+			set	{ if (value) chdsn.Checked=true; else chdsn.Checked=false; 	}
 		}
 		public bool csn
 		{
 			get	{ return chsn.Checked; }
-			set	{ if (value) chsn.Checked=true; else chsn.Checked=true; 	}
+			set	{ if (value) chsn.Checked=true; else chsn.Checked=false; 	}
 		}
 		public bool cds
 		{
 			get	{ return chds.Checked; }
-			set	{ if (value) chds.Checked=true; else chds.Checked=true; 	}
+			set	{ if (value) chds.Checked=true; else chds.Checked=false; 	}
 		}
 		public bool cdom
 		{
 			get	{ return chdom.Checked; }
-			set	{ if (value) chdom.Checked=true; else chdom.Checked=true; 	}
+			set	{ if (value) chdom.Checked=true; else chdom.Checked=false; 	}
 		}
 		public bool cdg
 		{
 			get	{ return chdg.Checked; }
-			set	{ if (value) chdg.Checked=true; else chdg.Checked=true; 	}
+			set	{ if (value) chdg.Checked=true; else chdg.Checked=false; 	}
 		}
 		public bool vip
 		{
 			get { return cvip.Checked; }
-			set	{ if (value) cvip.Checked=true; else cvip.Checked=true;	}
+			set	{ if (value) cvip.Checked=true; else cvip.Checked=false;	}
 		}
 		public bool veip
 		{
 			get	{ return cveip.Checked; }
-			set	{ if (value) cveip.Checked=true; else cveip.Checked=true; 	}
+			set	{ if (value) cveip.Checked=true; else cveip.Checked=false; 	}
 		}
 		public bool vphip
 		{
 			get	{ return cvphip.Checked; }
-			set	{ if (value) cvphip.Checked=true; else cvphip.Checked=true; 	}
+			set	{ if (value) cvphip.Checked=true; else cvphip.Checked=false; 	}
 		}
 		public bool vcap
 		{
 			get	{ return cvcap.Checked; }
-			set	{ if (value) cvcap.Checked=true; else cvcap.Checked=true; 	}
+			set	{ if (value) cvcap.Checked=true; else cvcap.Checked=false; 	}
 		}
 		public bool vnaip
 		{
 			get { return cvnaip.Checked; }
-			set	{ if (value) cvnaip.Checked=true; else cvnaip.Checked=true;	}
+			set	{ if (value) cvnaip.Checked=true; else cvnaip.Checked=false;	}
 		}
 		public bool vhn
 		{
 			get	{ return cvhn.Checked; }
-			set	{ if (value) cvhn.Checked=true; else cvhn.Checked=true; 	}
+			set	{ if (value) cvhn.Checked=true; else cvhn.Checked=false; 	}
 		}
 		public bool vdsn
 		{
 			get	{ return cvdsn.Checked; }
-			set	{ if (value) cvdsn.Checked=true; else cvdsn.Checked=true; 	}
+			set	{ if (value) cvdsn.Checked=true; else cvdsn.Checked=false; 	}
 		}
 		public bool vsn
 		{
 			get	{ return cvsn.Checked; }
-			set	{ if (value) cvsn.Checked=true; else cvsn.Checked=true; 	}
+			set	{ if (value) cvsn.Checked=true; else cvsn.Checked=false; 	}
 		}
 		public bool vds
 		{
 			get	{ return cvds.Checked; }
-			set	{ if (value) cvds.Checked=true; else cvds.Checked=true; 	}
+			set	{ if (value) cvds.Checked=true; else cvds.Checked=false; 	}
 		}
 		public bool vdom
 		{
 			get	{ return cvdom.Checked; }
-			set	{ if (value) cvdom.Checked=true; else cvdom.Checked=true; 	}
+			set	{ if (value) cvdom.Checked=true; else cvdom.Checked=false; 	}
 		}
 		public bool vdg
 		{
 			get	{ return cvdg.Checked; }
-			set	{ if (value) cvdg.Checked=true; else cvdg.Checked=true; 	}
+			set	{ if (value) cvdg.Checked=true; else cvdg.Checked=false; 	}
 		}
 		public string ipa
 		{

@@ -38,7 +38,7 @@ namespace IPPanel
 		private int m_panelCookie;
 		private IListOutput m_output;
         private String sa, r1, r2, r3, r4, r5, r6, r7, r8, server, cb, IPA, EIP, PHIP, CAP, NAIP, HN, DSN, SN, DS, DOM, DG;
-		private bool m_in = false;
+		private bool? m_in = null;
 		private bool ish;
 		private bool ep = false;
 		private bool ipass = false;
@@ -678,16 +678,12 @@ namespace IPPanel
                                         string[] naip = (string[])objReturn["IPAddress"];
                                         if (naip != null)
                                         {
-                                            // Each address overwrites the text of the same row, so
-                                            // only the last entry of the array is shown. Subnet
-                                            // and gateway below behave the same way.
-                                            foreach (string ipa in naip)
-                                            {
-                                                if (VNAIP == false)
-                                                    cnaip.SetText(NAIP + ipa);
-                                                else cnaip.SetText(NAIP + "\n" + ipa);
-                                                cnaip.SetUserData(0, 10);
-                                            }
+                                            // Every address of the array shows in the row, IPv4
+                                            // and IPv6 alike. Subnet and gateway below do the same.
+                                            if (VNAIP == false)
+                                                cnaip.SetText(NAIP + string.Join(", ", naip));
+                                            else cnaip.SetText(NAIP + "\n" + string.Join(", ", naip));
+                                            cnaip.SetUserData(0, 10);
                                         }
                                         else
                                         {
@@ -738,13 +734,10 @@ namespace IPPanel
                                         string[] naip = (string[])objReturn["IPSubnet"];
                                         if (naip != null)
                                         {
-                                            foreach (string ipa in naip)
-                                            {
-                                                if (VSN == false)
-                                                    sn.SetText(SN + ipa);
-                                                else sn.SetText(SN + "\n" + ipa);
-                                                sn.SetUserData(0, 6);
-                                            }
+                                            if (VSN == false)
+                                                sn.SetText(SN + string.Join(", ", naip));
+                                            else sn.SetText(SN + "\n" + string.Join(", ", naip));
+                                            sn.SetUserData(0, 6);
                                         }
                                         else
                                         {
@@ -816,13 +809,10 @@ namespace IPPanel
                                         string[] dga = (string[])objReturn["DefaultIPGateway"];
                                         if (dga != null)
                                         {
-                                            foreach (string dgg in dga)
-                                            {
-                                                if (VDG == false)
-                                                    dg.SetText(DG + dgg);
-                                                else dg.SetText(DG + "\n" + dgg);
-                                                dg.SetUserData(0, 8);
-                                            }
+                                            if (VDG == false)
+                                                dg.SetText(DG + string.Join(", ", dga));
+                                            else dg.SetText(DG + "\n" + string.Join(", ", dga));
+                                            dg.SetUserData(0, 8);
                                         }
                                         else
                                         {
@@ -1287,17 +1277,17 @@ namespace IPPanel
 		{
 			try
 			{	
-						// The list refreshes only when connectivity changes state, checked every 5
-						// seconds. The connection state is queried twice per tick, so a change
+						// The list refreshes on the first check and when connectivity changes
+						// state, checked every 5 seconds. The connection state is queried twice per tick, so a change
 						// between the two calls is handled on the next tick. Exceptions are
 						// swallowed so that the timer keeps running.
-						if ( IsConnectedToInternet() == true & m_in == false)
+						if ( IsConnectedToInternet() == true & m_in != true)
 						{
 							m_in = true;
 							this.Updatet();
 							m_output.Invalidate();
 						}
-						if ( IsConnectedToInternet() == false & m_in == true)
+						if ( IsConnectedToInternet() == false & m_in != false)
 						{
 							m_in = false;
 							this.Updatet();
@@ -1525,6 +1515,9 @@ namespace IPPanel
                     navgdet.Create(Handle.ToInt32(), 3, ref ptdet, ref szdet);
 
 
+                    // Each popup starts with no lines left from an earlier one.
+                    r1 = r2 = r3 = r4 = r5 = r6 = r7 = r8 = sa = null;
+                    rnn = 0;
                     String queryString = "SELECT * FROM Win32_NetworkAdapterConfiguration";
                     ManagementObjectSearcher obj = new ManagementObjectSearcher(queryString);
                     if (obj != null)
@@ -1548,10 +1541,7 @@ namespace IPPanel
                                     {
                                         string[] naip = (string[])objReturn["IPAddress"];
                                         if (naip != null)
-                                        {
-                                            foreach (string ipa in naip)
-                                                r8 = NAIP + ipa;
-                                        }
+                                            r8 = NAIP + string.Join(", ", naip);
                                         else r8 = NAIP + "N/A";
                                     }
                                     if (CPHIP == true)
@@ -1573,10 +1563,7 @@ namespace IPPanel
                                     {
                                         string[] naip = (string[])objReturn["IPSubnet"];
                                         if (naip != null)
-                                        {
-                                            foreach (string ipa in naip)
-                                                r4 = SN + ipa;
-                                        }
+                                            r4 = SN + string.Join(", ", naip);
                                         else r4 = SN + "N/A";
                                     }
                                     if (CDS == true)
@@ -1623,10 +1610,7 @@ namespace IPPanel
                                     {
                                         string[] dga = (string[])objReturn["DefaultIPGateway"];
                                         if (dga != null)
-                                        {
-                                            foreach (string dgg in dga)
-                                                r5 = DG + dgg + "\r\n";
-                                        }
+                                            r5 = DG + string.Join(", ", dga) + "\r\n";
                                         else r5 = DG + "N/A";
                                     }
                                 }
@@ -1643,9 +1627,8 @@ namespace IPPanel
                             vf = false;
                         }
                         else sa = sa + "\r\n" + rn[j];
-                    // r1 to r8 and sa are fields, so lines for checks that are switched off, or a
-                    // caption that matches no adapter, keep the text from an earlier popup or stay
-                    // null.
+                    // Lines for checks that are switched off, or a caption that matches no
+                    // adapter, stay empty.
                     navgdet.Set(r1 + "\r\n" + r8 + "\r\n" + r6 + "\r\n" + r2 + "\r\n" + r3 + "\r\n" + r4 + "\r\n" +
                         sa + "\r\n" + r7 + "\r\n" + r5);
 
