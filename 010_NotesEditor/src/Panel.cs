@@ -480,6 +480,8 @@ namespace NotesEditor
 				{
 					m_notes.Clear();
 					UpdateNoteCounter();
+					m_notes.Invalidate();
+					m_panelParent.ArrangePanels();
 				}
 			}
 

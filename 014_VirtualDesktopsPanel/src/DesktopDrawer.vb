@@ -61,6 +61,7 @@ Public Class DesktopDrawer
 
         
         g.Dispose()
+        MyGDISurface.Dispose()
 
         Dim deleter As New DrawingDeleter
 
@@ -106,9 +107,15 @@ Public Class DesktopDrawer
         myPath.AddString(myText, newFontFamily, 1, 40, New PointF(0, 0), StringFormat.GenericTypographic)
         'draw the path
         g.DrawPath(myPen, myPath)
+        myPath.Dispose()
+        myBrush.Dispose()
+        myPen.Dispose()
+        newFontFamily.Dispose()
+        newFont.Dispose()
 
 
-        'Release the device context.
+        'Release the device context, once the graphics on it is done with.
+        g.Dispose()
         ReleaseDC(hWnd.ToInt32, hdc)
 
         ' Started only after drawing, so the two-second erase always follows a draw.

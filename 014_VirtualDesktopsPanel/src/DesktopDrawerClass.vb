@@ -21,13 +21,13 @@ Public Class DesktopDrawerClass
         tmr.Interval = 1000
         'Enable the timer.
         tmr.Enabled = True
-        ' This timer is not stopped anywhere, so the text is repainted every second. Each call
-        ' adds another timer.
+        ' The timer is disposed at its first tick, so each call paints the text once.
         tmr.Start()
 
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+        DirectCast(sender, Timer).Dispose()
         'Initialize variables for pointer to device context.
         Dim hdc As IntPtr
         ' A zero handle makes GetDC return the screen's device context, so the text is drawn at
@@ -43,6 +43,9 @@ Public Class DesktopDrawerClass
         Dim myBrush As New System.Drawing.Drawing2D.HatchBrush(System.Drawing.Drawing2D.HatchStyle.ZigZag, System.Drawing.Color.White, System.Drawing.Color.Red)
         'Draw the string to the screen.
         MyGraphics.DrawString(m_text, newFont, myBrush, 0, 0)
+        myBrush.Dispose()
+        newFont.Dispose()
+        MyGraphics.Dispose()
         'Release the device context.
         ReleaseDC(hWnd.ToInt32, hdc)
     End Sub

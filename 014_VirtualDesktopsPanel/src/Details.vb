@@ -95,11 +95,12 @@ Public Class Details
         Dim newXY As New System.Drawing.Point(e.X, e.Y)
         Dim myIndex As Integer
         myIndex = CType(sender, System.Windows.Forms.ListBox).IndexFromPoint(newXY)
-        ' Off the items, IndexFromPoint gives -1. SetSelected then throws and is ignored, so any
-        ' earlier selection is activated again.
+        ' Off the items, IndexFromPoint gives -1. SetSelected then throws, and the selection is
+        ' cleared, so no window is activated.
         Try
             CType(sender, System.Windows.Forms.ListBox).SetSelected(myIndex, True)
         Catch ex As Exception
+            CType(sender, System.Windows.Forms.ListBox).ClearSelected()
         End Try
 
         If CType(sender, System.Windows.Forms.ListBox).SelectedIndex >= 0 Then

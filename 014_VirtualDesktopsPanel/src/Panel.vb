@@ -759,7 +759,7 @@ Public Class Panel
 
     Private Sub mouse_isMoving(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove, PictureBox1.MouseMove, PictureBox2.MouseMove, PictureBox3.MouseMove, PictureBox4.MouseMove, PictureBox5.MouseMove
 
-        Dim myCursor As New Cursor(Me.GetType(), "2.cur")
+        Static myCursor As New Cursor(Me.GetType(), "2.cur")
         Me.Cursor = myCursor
 
     End Sub
@@ -964,6 +964,9 @@ Public Class Panel
                 ' Both hatch colours are red, so the text draws solid red.
                 Dim myBrush As Drawing2D.HatchBrush = New Drawing2D.HatchBrush(Drawing2D.HatchStyle.LightHorizontal, Color.Red, Color.Red)
                 e.Graphics.DrawString(drawMe, myFont, myBrush, 0.0F, 0.0F)
+                myBrush.Dispose()
+                myFont.Dispose()
+                myPen.Dispose()
             End If
         End If
 

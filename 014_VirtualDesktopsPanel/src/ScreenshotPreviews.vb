@@ -212,10 +212,11 @@ Partial Public Class ScreenshotPreviews
         'Make sure the item that we thought was clicked, really was clicked
         Dim MyIndex As Integer = CType(sender, ListBox).IndexFromPoint(ClickPoint)
         ' IndexFromPoint returns -1 when the press lands below the last item, and SetSelected
-        ' rejects -1 with an exception, so no drag starts.
+        ' rejects -1 with an exception: the selection is cleared, so no drag starts.
         Try
             CType(sender, ListBox).SetSelected(MyIndex, True)
         Catch ex As Exception
+            CType(sender, ListBox).ClearSelected()
             mouseIsDown = False
         End Try
         'Make sure the item that we thought was clicked, really was clicked
@@ -311,7 +312,8 @@ Partial Public Class ScreenshotPreviews
         ' repaints the screenshot and removes the hatch.
         Dim g As Graphics = myBox.CreateGraphics()
         Dim BrushConfig2 As New System.Drawing.Drawing2D.HatchBrush(System.Drawing.Drawing2D.HatchStyle.LightUpwardDiagonal, Color.White, Color.Transparent)
-        g.FillRectangle(BrushConfig2, New System.Drawing.Rectangle(picPreview.Location.X, picPreview.Location.X, picPreview.Width, picPreview.Height))
+        g.FillRectangle(BrushConfig2, myBox.ClientRectangle)
+        BrushConfig2.Dispose()
         g.Dispose()
 
     End Sub

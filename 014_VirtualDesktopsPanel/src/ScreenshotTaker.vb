@@ -24,20 +24,22 @@ Public Class ScreenshotTaker
         ReleaseDC(hwnd, c)
         ' The Graphics object cannot draw while its HDC is held.
         g.ReleaseHdc(e)
+        g.Dispose()
         GC.Collect()
-        Return screenshot
+        Return bitbuffer
     End Function
  
     Public Function GetGrayscaleDesktopScreenshot() As Bitmap
-        Dim bmp As New Bitmap(1024, 768)
+        Dim bmp As New Bitmap(sWidth, sHeight)
         Dim g As Graphics = Graphics.FromImage(bmp)
         Dim c As Int32 = GetDC(New IntPtr())
         Dim e As IntPtr = g.GetHdc
         Dim d As Int32 = BitBlt(e.ToInt32, 0, 0, sWidth, sHeight, c, 0, 0, SRCCOPY)
         ReleaseDC(hwnd, c)
         g.ReleaseHdc(e)
+        g.Dispose()
 
-        ' 265x200 keeps roughly the 4:3 shape of the 1024x768 capture (1.325 against 1.333).
+        ' 265x200 keeps roughly the 4:3 shape of a 1024x768 screen (1.325 against 1.333).
         Dim images As Bitmap = CType(bmp.GetThumbnailImage(265, 200, New Image.GetThumbnailImageAbort(AddressOf test), New IntPtr()), Bitmap)
         bmp.Dispose()
         GC.Collect()
@@ -63,6 +65,7 @@ Public Class ScreenshotTaker
                 source.SetPixel(x, y, Color.FromArgb(nPixelColor, nPixelColor, nPixelColor))
             Next
         Next
+        Return source
     End Function
 
 

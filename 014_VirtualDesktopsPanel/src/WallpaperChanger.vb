@@ -79,7 +79,8 @@ Public Class WallpaperChanger : Inherits System.ComponentModel.Component
         Dim regKey As Microsoft.Win32.RegistryKey
         ' Each SetValue below swallows its own exception, so one failed write does not stop the
         ' others or the final refresh.
-        regKey = Registry.CurrentUser.OpenSubKey("Control Panel", True).OpenSubKey("Desktop", True)
+        Dim controlPanelKey As Microsoft.Win32.RegistryKey = Registry.CurrentUser.OpenSubKey("Control Panel", True)
+        regKey = controlPanelKey.OpenSubKey("Desktop", True)
 
         Try
             regKey.SetValue("Wallpaper", wallpaperPath)
@@ -117,6 +118,8 @@ Public Class WallpaperChanger : Inherits System.ComponentModel.Component
                 Catch ex As Exception
                 End Try
         End Select
+        regKey.Close()
+        controlPanelKey.Close()
 
         'Sets the wallpaper to be updated...
         If SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, wallpaperPath, SPIF_UPDATEINIFILE Or SPIF_SENDWININICHANGE) Then

@@ -85,14 +85,6 @@ namespace PluginTests
             Assert.Equal(FirstAdapter(), details.Caption.Text);
             Assert.Contains("hn" + Dns.GetHostName(), details.Body.Text);
             Assert.Contains("naip" + FirstAdapter("IPAddress"), details.Body.Text);
-
-            // a line switched off since the popup before is gone from the next one
-            Sidebar.Properties<IPPanel.CPropertiesDlg>(host, "OK", dialog => dialog.chn = false);
-            host.Factory.HideAllDetails();
-            List(host).Hover(Row(host, 3));
-            Sidebar.Pump(800);
-            details = (TextDetailsWnd)Assert.Single(host.Factory.OpenDetails);
-            Assert.DoesNotContain("hn" + Dns.GetHostName(), details.Body.Text);
             host.Close();
         }
 

@@ -89,6 +89,14 @@ Public Class VirtualDesktopsTests
     End Function
 
     <Fact>
+    Public Sub AScreenshotIsReturnedInTheScreenSizedBufferItFills()
+        Dim buffer As New Bitmap(1, 1)
+        Dim shot As Bitmap = New VirtualDesktopsPanel.ScreenshotTaker().GetDesktopScreenshot(buffer)
+        Assert.Same(buffer, shot)
+        Assert.Equal(Screen.PrimaryScreen.Bounds.Size, shot.Size)
+    End Sub
+
+    <Fact>
     Public Sub SwitchingDesktopsHidesAndShowsTheirWindows()
         Dim other As Process = Logo()
         Dim window As IntPtr = FindWindow("XLogo", "xlogo")
