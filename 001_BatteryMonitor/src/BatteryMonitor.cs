@@ -108,6 +108,7 @@ namespace BatteryMonitor
                 m_timer.Interval = updateInterval;
                 m_timer.Start();
             }
+            dlg.Dispose();
         }
 
         private void InitializeSettings(IXmlNode root)

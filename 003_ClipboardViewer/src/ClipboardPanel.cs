@@ -349,6 +349,7 @@ namespace ClipboardViewer
     /// </summary>
     public void Close()
     {
+      m_ClipboardNotificationForm.Close();
       m_Clips.Close();
       m_Clips = null;
     }

@@ -86,14 +86,22 @@ namespace ClipObjects
 			lock(typeof(StoreRestore))
 			{
 				IFormatter formatter = new BinaryFormatter();
+				// The file is replaced only once the whole store has serialized, so a store that
+				// cannot be saved leaves the clips saved before.
+				MemoryStream buffer = new MemoryStream();
+				try
+				{
+					formatter.Serialize(buffer, m_clipObjects);
+				}
+				catch (Exception)
+				{
+					return;
+				}
 				Stream stream = new FileStream(m_SerializeFile,FileMode.Create, FileAccess.Write, FileShare.None);
 
 				try
 				{
-					formatter.Serialize(stream, m_clipObjects);
-				}
-				catch (Exception)
-				{
+					buffer.WriteTo(stream);
 				}
 				finally
 				{

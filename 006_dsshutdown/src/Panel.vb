@@ -601,7 +601,7 @@ Partial Public Class Panel
                     ' The test is strictly less-than, so a button whose right edge would land
                     ' exactly on the panel width moves to the next row. The first button of a
                     ' row is always placed, even when it is wider than the panel.
-                    If ((offsetX + m_intButtonWidth) < width) Then
+                    If ((offsetX + m_intButtonWidth) < width) Or iNumButtonsThatFitInRow = 0 Then
                         arlButtonLocations.Add(New Point(offsetX, offsetY))
                         offsetX += m_intButtonWidth + m_intWidthPadding
                         iNumButtonsThatFitInRow += 1

@@ -148,6 +148,9 @@ Partial Public Class PropertiesDlg
                     End If
                 End If
             End If
+            For Each sidebarProcess As Process In p
+                sidebarProcess.Dispose()
+            Next
 
         Catch ex As Exception
             Throw ex

@@ -110,6 +110,7 @@ namespace SimpleCalendar
 				showWeekNumbers = dlg.ShowWeekNumbers;
 				UpdateCalendar();
 			}
+			dlg.Dispose();
 		}
 
 		private void InitializeSettings(DesktopSidebar.IXmlNode root)

@@ -106,6 +106,18 @@ namespace PluginTests
         }
 
         [Fact]
+        public void AStoreThatCannotBeSavedKeepsTheClipsSavedBefore()
+        {
+            string file = Path.GetTempFileName();
+            ClipObjects.ClipObjectStore store = new ClipObjects.ClipObjectStore();
+            store.m_ClipObjects.Add(new ClipObjects.MyClipObject(new[] { DataFormats.Text }, DataFormats.Text, "kept", "kept", "kept", null));
+            new ClipObjects.StoreRestore(ref store, file).Serialize();
+            store.m_ClipObjects.Add(new ClipObjects.MyClipObject(new[] { "Custom" }, "Custom", "custom", "custom", new System.Diagnostics.Stopwatch(), null));
+            new ClipObjects.StoreRestore(ref store, file).Serialize();
+            Assert.Equal("kept", ((ClipObjects.MyClipObject)Assert.Single(ClipObjects.StoreRestore.Deserialize(file).m_ClipObjects)).m_longName);
+        }
+
+        [Fact]
         public void TheMenuClearsTheListAndDeletesARow()
         {
             Host host = Start();
