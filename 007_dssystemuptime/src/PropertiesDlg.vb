@@ -177,8 +177,8 @@ Public Class PropertiesDlg
             ' CounterLib.dll is loaded from the folder holding this assembly.
             Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(ImagesPath & "CounterLib.dll")
             ' The resource name is built from the item text, so "n03" reads "CounterLib.n03.gif".
-            ' A missing resource keeps the previous preview. The bitmap reads its stream for as long as
-            ' it is shown, so the stream stays open; the preview before it is disposed.
+            ' A missing resource keeps the previous preview. The bitmap reads its stream for as long
+            ' as it is shown, so the stream stays open; the preview before it is disposed.
             Dim strm As System.IO.Stream = asm.GetManifestResourceStream("CounterLib." & str & ".gif")
             If strm IsNot Nothing Then
                 Try

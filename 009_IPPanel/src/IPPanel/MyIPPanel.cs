@@ -1278,9 +1278,9 @@ namespace IPPanel
 			try
 			{	
 						// The list refreshes on the first check and when connectivity changes
-						// state, checked every 5 seconds. The connection state is queried twice per tick, so a change
-						// between the two calls is handled on the next tick. Exceptions are
-						// swallowed so that the timer keeps running.
+						// state, checked every 5 seconds. The connection state is queried twice
+						// per tick, so a change between the two calls is handled on the next
+						// tick. Exceptions are swallowed so that the timer keeps running.
 						if ( IsConnectedToInternet() == true & m_in != true)
 						{
 							m_in = true;
