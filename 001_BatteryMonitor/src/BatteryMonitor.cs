@@ -38,7 +38,7 @@ namespace BatteryMonitor
             this.m_timer.Start();
         }
 
-        public nint GetHwnd()
+        public IntPtr GetHwnd()
         {
             return (IntPtr)this.m_output.GetHwnd();
         }
