@@ -264,7 +264,7 @@ namespace ClipboardViewer
     /// </summary>
     /// <returns>The panel's window handle</returns>
     /// <remarks>This function is only called after IPanel::Create.</remarks>
-    public nint GetHwnd()
+    public IntPtr GetHwnd()
     {
       return Handle;
     }
@@ -288,7 +288,7 @@ namespace ClipboardViewer
     {
       try
       {
-        nint hDC = pea.Graphics.GetHdc();
+        IntPtr hDC = pea.Graphics.GetHdc();
         IGraphics iGraph = m_sidebar.CreateGraphics((int)hDC);
         m_panelParent.DrawPanelBackground(iGraph, m_panelCookie);
         pea.Graphics.ReleaseHdc(hDC);
@@ -1432,12 +1432,12 @@ namespace ClipboardViewer
     /// </summary>
     /// <param name="pt">Contains the point at which the context menu was launched in screen coordinates.</param>
     /// <returns>HMENU or native type</returns>
-    nint IPanelContextMenu.GetContextMenu(tagPOINT pt)
+    IntPtr IPanelContextMenu.GetContextMenu(tagPOINT pt)
     {
       m_sidebar.GetControlFactory().HideAllDetails();
       IControlFactory iControlFactory = m_sidebar.GetControlFactory();
       
-			nint hMenu = iControlFactory.CreatePopupMenu();
+			IntPtr hMenu = iControlFactory.CreatePopupMenu();
       try
       {
         IListRow row = m_Clips.GetRowFromPoint(pt);
