@@ -696,9 +696,9 @@ namespace ctlFileManager
                 fileop.pTo = Environment.GetFolderPath(System.Environment.SpecialFolder.Desktop);
             else
                 fileop.pTo = m_strCurrentFolder;
-            // 320 is the flag value passed to SHFileOperation for every paste; the call returns
-            // nonzero on failure.
-            fileop.fFlags = 320;
+            // Every paste keeps undo information and shows a simple progress dialog; the call
+            // returns nonzero on failure.
+            fileop.fFlags = JFunc.FOF_ALLOWUNDO | JFunc.FOF_SIMPLEPROGRESS;
             if (JFunc.SHFileOperation(ref fileop) != 0)
                 PSetMessage("Unable to paste files", true);
             PShowFiles(m_strCurrentFolder, true);
