@@ -242,8 +242,7 @@ namespace ctlFileManager
         {
             get
             {
-                bool bValue = true;
-                return (lvMain.MultiSelect == bValue);
+                return (lvMain.MultiSelect);
             }
             set
             {
@@ -582,7 +581,6 @@ namespace ctlFileManager
             FileInfo fInfo;
             int intCntr;
             string[] arrSrce;
-            string strDest = "";
 
             // Create IWshShell object
             IWshRuntimeLibrary.IWshShell_Class oShell = new IWshRuntimeLibrary.IWshShell_ClassClass();
@@ -611,8 +609,6 @@ namespace ctlFileManager
                     dInfo = new DirectoryInfo(arrSrce[intCntr]);
                     if (dInfo.Exists)
                     {
-                        // create the shortcut target path
-                        strDest = Path.Combine(strDestRoot, dInfo.Name);
                         // The link is named "Shortcut to <name>.lnk" in the target folder and
                         // overwrites a link of that name.
                         oST = oShell.CreateShortcut(strDestRoot + "\\Shortcut to " + dInfo.Name + ".lnk") as IWshRuntimeLibrary.IWshShortcut_Class;
@@ -627,9 +623,6 @@ namespace ctlFileManager
 
                         if (fInfo.Exists)
                         {
-                            // create the shortcut target path
-                            strDest = Path.Combine(strDestRoot, fInfo.Name);
-
                             // create the shortcut pointing at the target file
                             oST = oShell.CreateShortcut(strDestRoot + "\\Shortcut to " + fInfo.Name + ".lnk") as IWshRuntimeLibrary.IWshShortcut_Class;
                             oST.Description = "Shortcut to " + fInfo.Name;
@@ -656,7 +649,6 @@ namespace ctlFileManager
                 PSI.RedirectStandardInput = false;
                 PSI.RedirectStandardOutput = false;
                 PSI.UseShellExecute = false;
-                System.Diagnostics.Process pProc = new System.Diagnostics.Process();
                 System.Diagnostics.Process.Start(PSI);
             }
         }
@@ -890,12 +882,8 @@ namespace ctlFileManager
         /// </summary>
         private void PGetDriveData()
         {
-            JDriveData jDriveData;
-            jDriveData = new JDriveData();
-            string[] strDrives = Environment.GetLogicalDrives();
             m_alDriveData = new ArrayList();
-            // The drive list is always the single entry "C:\"; the logical drives read above are
-            // not stored.
+            // The drive list is always the single entry "C:\".
             m_alDriveData.Add("C:\\");
         }
         /// <summary>
@@ -1210,10 +1198,6 @@ namespace ctlFileManager
 
                         if (strFiles != null)
                         {
-                            JFunc.POINT pt;
-                            pt.x = p.X;
-                            pt.y = p.Y;
-
                             JGSysCntxtMenu.JShowContextMenu(base.Handle, strFiles, p.X, p.Y, true);
                         }
                     }
@@ -2436,10 +2420,6 @@ namespace ctlFileManager
                     if (dInfo.Exists)
                     {
                         p = tvMain.PointToScreen(p);
-                        JFunc.POINT pt;
-                        pt.x = p.X;
-                        pt.y = p.Y;
-
                         if (arrSelected != null)
                             JGSysCntxtMenu.JShowContextMenu(base.Handle, arrSelected, p.X, p.Y, true);
                     }
