@@ -252,7 +252,6 @@ namespace ctlFileManager
             double dblReturn = 0;
             double dblActualSize = dblSizeInBytes;
             int intWhereAmI = 0;
-            int I = (int)SizeRequired;
             string strFormat = "##0";
             string strSuffix = "";
 
@@ -264,9 +263,9 @@ namespace ctlFileManager
                 }
             }
 
-            switch (I)
+            switch (SizeRequired)
             {
-                case (int)JGSizes.lowest:
+                case JGSizes.lowest:
 
                     switch (intWhereAmI)
                     {
@@ -297,19 +296,19 @@ namespace ctlFileManager
                     }
 
                     break;
-                case (int)JGSizes.bytes:
+                case JGSizes.bytes:
                     dblReturn = dblSizeInBytes;
                     strSuffix = " bytes";
                     break;
-                case (int)JGSizes.kb:
+                case JGSizes.kb:
                     dblReturn = dblSizeInBytes / 1024d;
                     strSuffix = " KB";
                     break;
-                case (int)JGSizes.MB:
+                case JGSizes.MB:
                     dblReturn = dblSizeInBytes / 1024d / 1024d;
                     strSuffix = " MB";
                     break;
-                case (int)JGSizes.GB:
+                case JGSizes.GB:
                     dblReturn = dblSizeInBytes / 1024d / 1024d / 1024d;
                     strSuffix = " GB";
                     break;
