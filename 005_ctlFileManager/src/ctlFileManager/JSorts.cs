@@ -142,7 +142,7 @@ namespace ctlFileManager
             //Taken from http://support.microsoft.com/default.aspx?scid=kb;EN-US;q321875
             //(How To Sort an Array in Visual Basic .NET with the Quicksort Algorithm).
 
-            JFolderData hmmm;
+            JFolderData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             // The pivot value is copied before partitioning, so later swaps that move its element
@@ -171,9 +171,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     // Both indices step past the swapped pair; when i == j this moves them past
                     // each other and ends the loop.
                     i = i + 1;
@@ -203,7 +203,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFolderData hmmm;
+            JFolderData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].dInfo.Name;
@@ -223,9 +223,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -250,7 +250,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFolderData hmmm;
+            JFolderData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             DateTime Ref = jfd[((lngFirstElement + lngLastElement) / 2)].dInfo.LastWriteTime;
@@ -270,9 +270,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -296,7 +296,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFolderData hmmm;
+            JFolderData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             DateTime Ref = jfd[((lngFirstElement + lngLastElement) / 2)].dInfo.LastWriteTime;
@@ -316,9 +316,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -343,7 +343,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFolderData hmmm;
+            JFolderData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].strFolderAttributes;
@@ -363,9 +363,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -389,7 +389,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFolderData hmmm;
+            JFolderData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].strFolderAttributes;
@@ -409,9 +409,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -497,7 +497,7 @@ namespace ctlFileManager
             ////Taken from http://support.microsoft.com/default.aspx?scid=kb;EN-US;q321875
             ////(How To Sort an Array in Visual Basic .NET with the Quicksort Algorithm).
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].fInfo.Name;
@@ -517,9 +517,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -540,7 +540,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].fInfo.Name;
@@ -560,9 +560,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -586,7 +586,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].strFileAttributes;
@@ -606,9 +606,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -629,7 +629,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].strFileAttributes;
@@ -649,9 +649,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -675,7 +675,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             DateTime Ref = jfd[((lngFirstElement + lngLastElement) / 2)].fInfo.LastWriteTime;
@@ -695,9 +695,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -718,7 +718,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             DateTime Ref = jfd[((lngFirstElement + lngLastElement) / 2)].fInfo.LastWriteTime;
@@ -738,9 +738,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -765,7 +765,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             // The pivot is the byte length of the middle element; for first 0 and last 9 that is
@@ -787,9 +787,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -813,7 +813,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             long Ref = jfd[((lngFirstElement + lngLastElement) / 2)].fInfo.Length;
@@ -833,9 +833,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -860,7 +860,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].strFileType;
@@ -880,9 +880,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
@@ -903,7 +903,7 @@ namespace ctlFileManager
         {
             //Same algorithm as above, so refer to that procedure for documentation.
 
-            JFileData hmmm;
+            JFileData swapped;
             long i = lngFirstElement;
             long j = lngLastElement;
             string Ref = jfd[((lngFirstElement + lngLastElement) / 2)].strFileType;
@@ -923,9 +923,9 @@ namespace ctlFileManager
                 if ((i <= j))
                 {
                     // Swap files
-                    hmmm = jfd[i];
+                    swapped = jfd[i];
                     jfd[i] = jfd[j];
-                    jfd[j] = hmmm;
+                    jfd[j] = swapped;
                     i = i + 1;
                     j = j - 1;
                 }
