@@ -25,7 +25,7 @@ Partial Public Class Panel
         Public type As ButtonType
     End Structure
     ''' <summary>
-    ''' The values must match the command ids passed to each button's Init in Create.
+    ''' Each value is the command id its button's Init gets in Create.
     ''' </summary>
     Private enum ButtonType
         LOGOFF = 100
@@ -118,33 +118,32 @@ Partial Public Class Panel
             m_intButtonWidth = sz.cx
 
             m_btnLogOff = m_sidebar.GetControlFactory.CreateSkinButton
-            ' Command ids 100 to 106 match the ButtonType values that OnClick switches on.
-            ' Change both together.
-            m_btnLogOff.Init(mgr, Me, mgr.Name2Id("dsshutdown.logoff"), mgr.Name2Id("dsshutdown.logoff"), 100)
+            ' Each button's command id is its ButtonType, which OnClick switches on.
+            m_btnLogOff.Init(mgr, Me, mgr.Name2Id("dsshutdown.logoff"), mgr.Name2Id("dsshutdown.logoff"), ButtonType.LOGOFF)
             m_btnLogOff.Create(Me.Handle.ToInt32, True)
 
             m_btnShutdown = m_sidebar.GetControlFactory.CreateSkinButton()
-            m_btnShutdown.Init(mgr, Me, mgr.Name2Id("dsshutdown.shutdown"), mgr.Name2Id("dsshutdown.shutdown"), 101)
+            m_btnShutdown.Init(mgr, Me, mgr.Name2Id("dsshutdown.shutdown"), mgr.Name2Id("dsshutdown.shutdown"), ButtonType.SHUTDOWN)
             m_btnShutdown.Create(Me.Handle.ToInt32, True)
 
             m_btnRestart = m_sidebar.GetControlFactory.CreateSkinButton()
-            m_btnRestart.Init(mgr, Me, mgr.Name2Id("dsshutdown.reboot"), mgr.Name2Id("dsshutdown.reboot"), 102)
+            m_btnRestart.Init(mgr, Me, mgr.Name2Id("dsshutdown.reboot"), mgr.Name2Id("dsshutdown.reboot"), ButtonType.RESTART)
             m_btnRestart.Create(Me.Handle.ToInt32, True)
 
             m_btnLock = m_sidebar.GetControlFactory.CreateSkinButton()
-            m_btnLock.Init(mgr, Me, mgr.Name2Id("dsshutdown.lock"), mgr.Name2Id("dsshutdown.lock"), 103)
+            m_btnLock.Init(mgr, Me, mgr.Name2Id("dsshutdown.lock"), mgr.Name2Id("dsshutdown.lock"), ButtonType.LOCK)
             m_btnLock.Create(Me.Handle.ToInt32, True)
 
             m_btnHibernate = m_sidebar.GetControlFactory.CreateSkinButton()
-            m_btnHibernate.Init(mgr, Me, mgr.Name2Id("dsshutdown.hibernate"), mgr.Name2Id("dsshutdown.hibernate"), 104)
+            m_btnHibernate.Init(mgr, Me, mgr.Name2Id("dsshutdown.hibernate"), mgr.Name2Id("dsshutdown.hibernate"), ButtonType.HIBERNATE)
             m_btnHibernate.Create(Me.Handle.ToInt32, True)
 
             m_btnSuspend = m_sidebar.GetControlFactory.CreateSkinButton()
-            m_btnSuspend.Init(mgr, Me, mgr.Name2Id("dsshutdown.suspend"), mgr.Name2Id("dsshutdown.suspend"), 105)
+            m_btnSuspend.Init(mgr, Me, mgr.Name2Id("dsshutdown.suspend"), mgr.Name2Id("dsshutdown.suspend"), ButtonType.SUSPEND)
             m_btnSuspend.Create(Me.Handle.ToInt32, True)
 
             m_btnSwitchUser = m_sidebar.GetControlFactory.CreateSkinButton()
-            m_btnSwitchUser.Init(mgr, Me, mgr.Name2Id("dsshutdown.switchuser"), mgr.Name2Id("dsshutdown.switchuser"), 106)
+            m_btnSwitchUser.Init(mgr, Me, mgr.Name2Id("dsshutdown.switchuser"), mgr.Name2Id("dsshutdown.switchuser"), ButtonType.SWITCHUSER)
             m_btnSwitchUser.Create(Me.Handle.ToInt32, True)
 
         Catch ex As Exception
