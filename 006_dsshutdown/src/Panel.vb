@@ -627,7 +627,7 @@ Partial Public Class Panel
                         offsetX = 0
                         ' The gap between rows is a fixed 2 pixels, separate from
                         ' m_intWidthPadding.
-                        offsetY += CInt(m_intButtonHeight + 2)
+                        offsetY += m_intButtonHeight + 2
 
                         arlButtonLocations.Add(New Point(offsetX, offsetY))
 
@@ -650,10 +650,10 @@ Partial Public Class Panel
                 End If
 
                 ' Slots go to buttons in a fixed order: log off, shutdown, restart, lock,
-                ' hibernate, suspend, switch user. A hidden button uses no slot. Adding xx to
-                ' the list boxes a copy, so reusing the one structure for every button is
-                ' fine.
-                Dim xx As ButtonLocation
+                ' hibernate, suspend, switch user. A hidden button uses no slot. Adding
+                ' placedButton to the list boxes a copy, so reusing the one structure for every
+                ' button is fine.
+                Dim placedButton As ButtonLocation
                 m_arlButtons.Clear()
                 buttonCount = 0
 
@@ -667,13 +667,13 @@ Partial Public Class Panel
                                                 m_intButtonWidth, _
                                                 m_intButtonHeight )
 
-                        xx.region.X = CType(arlButtonLocations(buttonCount), Point).X
-                        xx.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
-                        xx.region.Width = m_intButtonWidth
-                        xx.region.Height = m_intButtonHeight
-                        xx.type = ButtonType.LOGOFF
+                        placedButton.region.X = CType(arlButtonLocations(buttonCount), Point).X
+                        placedButton.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
+                        placedButton.region.Width = m_intButtonWidth
+                        placedButton.region.Height = m_intButtonHeight
+                        placedButton.type = ButtonType.LOGOFF
 
-                        m_arlButtons.Add(xx)
+                        m_arlButtons.Add(placedButton)
                         buttonCount += 1
                     End If
                 End If
@@ -686,13 +686,13 @@ Partial Public Class Panel
                                                 m_intButtonWidth, _
                                                 m_intButtonHeight )
 
-                        xx.region.X = CType(arlButtonLocations(buttonCount), Point).X
-                        xx.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
-                        xx.region.Width = m_intButtonWidth
-                        xx.region.Height = m_intButtonHeight
-                        xx.type = ButtonType.SHUTDOWN
+                        placedButton.region.X = CType(arlButtonLocations(buttonCount), Point).X
+                        placedButton.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
+                        placedButton.region.Width = m_intButtonWidth
+                        placedButton.region.Height = m_intButtonHeight
+                        placedButton.type = ButtonType.SHUTDOWN
 
-                        m_arlButtons.Add(xx)
+                        m_arlButtons.Add(placedButton)
                         buttonCount += 1
                     End If
                 End If
@@ -705,13 +705,13 @@ Partial Public Class Panel
                                                 m_intButtonWidth, _
                                                 m_intButtonHeight )
 
-                        xx.region.X = CType(arlButtonLocations(buttonCount), Point).X
-                        xx.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
-                        xx.region.Width = m_intButtonWidth
-                        xx.region.Height = m_intButtonHeight
-                        xx.type = ButtonType.RESTART
+                        placedButton.region.X = CType(arlButtonLocations(buttonCount), Point).X
+                        placedButton.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
+                        placedButton.region.Width = m_intButtonWidth
+                        placedButton.region.Height = m_intButtonHeight
+                        placedButton.type = ButtonType.RESTART
 
-                        m_arlButtons.Add(xx)
+                        m_arlButtons.Add(placedButton)
                         buttonCount += 1
                     End If
                 End If
@@ -724,13 +724,13 @@ Partial Public Class Panel
                                                 m_intButtonWidth, _
                                                 m_intButtonHeight )
 
-                        xx.region.X = CType(arlButtonLocations(buttonCount), Point).X
-                        xx.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
-                        xx.region.Width = m_intButtonWidth
-                        xx.region.Height = m_intButtonHeight
-                        xx.type = ButtonType.LOCK
+                        placedButton.region.X = CType(arlButtonLocations(buttonCount), Point).X
+                        placedButton.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
+                        placedButton.region.Width = m_intButtonWidth
+                        placedButton.region.Height = m_intButtonHeight
+                        placedButton.type = ButtonType.LOCK
 
-                        m_arlButtons.Add(xx)
+                        m_arlButtons.Add(placedButton)
                         buttonCount += 1
                     End If
                 End If
@@ -743,13 +743,13 @@ Partial Public Class Panel
                                             m_intButtonWidth, _
                                             m_intButtonHeight )
 
-                        xx.region.X = CType(arlButtonLocations(buttonCount), Point).X
-                        xx.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
-                        xx.region.Width = m_intButtonWidth
-                        xx.region.Height = m_intButtonHeight
-                        xx.type = ButtonType.HIBERNATE
+                        placedButton.region.X = CType(arlButtonLocations(buttonCount), Point).X
+                        placedButton.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
+                        placedButton.region.Width = m_intButtonWidth
+                        placedButton.region.Height = m_intButtonHeight
+                        placedButton.type = ButtonType.HIBERNATE
 
-                        m_arlButtons.Add(xx)
+                        m_arlButtons.Add(placedButton)
                         buttonCount += 1
                     End If
                 End If
@@ -762,13 +762,13 @@ Partial Public Class Panel
                                                 m_intButtonWidth, _
                                                 m_intButtonHeight )
 
-                        xx.region.X = CType(arlButtonLocations(buttonCount), Point).X
-                        xx.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
-                        xx.region.Width = m_intButtonWidth
-                        xx.region.Height = m_intButtonHeight
-                        xx.type = ButtonType.SUSPEND
+                        placedButton.region.X = CType(arlButtonLocations(buttonCount), Point).X
+                        placedButton.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
+                        placedButton.region.Width = m_intButtonWidth
+                        placedButton.region.Height = m_intButtonHeight
+                        placedButton.type = ButtonType.SUSPEND
 
-                        m_arlButtons.Add(xx)
+                        m_arlButtons.Add(placedButton)
                         buttonCount += 1
                     End If
                 End If
@@ -781,13 +781,13 @@ Partial Public Class Panel
                                                 m_intButtonWidth, _
                                                 m_intButtonHeight )
 
-                        xx.region.X = CType(arlButtonLocations(buttonCount), Point).X
-                        xx.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
-                        xx.region.Width = m_intButtonWidth
-                        xx.region.Height = m_intButtonHeight
-                        xx.type = ButtonType.SWITCHUSER
+                        placedButton.region.X = CType(arlButtonLocations(buttonCount), Point).X
+                        placedButton.region.Y = CType(arlButtonLocations(buttonCount), Point).Y
+                        placedButton.region.Width = m_intButtonWidth
+                        placedButton.region.Height = m_intButtonHeight
+                        placedButton.type = ButtonType.SWITCHUSER
 
-                        m_arlButtons.Add(xx)
+                        m_arlButtons.Add(placedButton)
                     End If
                 End If
 
@@ -795,7 +795,7 @@ Partial Public Class Panel
                 arlButtonLocations = Nothing
                 ' The padding is added below the last row as well. GetFitHeight returns this
                 ' value until the next layout.
-                m_intGetFitHeight = CInt(offsetY + m_intButtonHeight + m_intWidthPadding)
+                m_intGetFitHeight = offsetY + m_intButtonHeight + m_intWidthPadding
                 Me.ResumeLayout(False)
             End If
 
