@@ -25,7 +25,7 @@ Public Class Plugin
         imageList.Images.Add(icon, Color.FromArgb(&H0, &HFF, &H0))
         ' "DSShutDown" must match the name tested in CreatePanel, or the sidebar's request
         ' creates no panel.
-        CType(Sidebar, DesktopSidebar.ISidebar).RegisterPanel("DSShutDown", "System Shutdown", "This panel can shutdown your PC.", imageList.Handle.ToInt32(), "", "system_cat", "", "", "", pluginCookie)
+        Sidebar.RegisterPanel("DSShutDown", "System Shutdown", "This panel can shutdown your PC.", imageList.Handle.ToInt32(), "", "system_cat", "", "", "", pluginCookie)
         imageList.Dispose()
         icon.Dispose()
     End Sub
