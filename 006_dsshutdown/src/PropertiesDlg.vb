@@ -124,7 +124,7 @@ Partial Public Class PropertiesDlg
         Me.lblRetrievedVersion.Text = ver.ToString()
 
         Dim p As Process()
-        Dim m_p As Process
+        Dim sidebar As Process
         Dim ip As IntPtr
         Dim rcWindow As New RECT
 
@@ -133,8 +133,8 @@ Partial Public Class PropertiesDlg
             ' rectangle can't be read, the form keeps its default location.
             p = Process.GetProcessesByName("dsidebar")
             If p.Length > 0 Then
-                m_p = p(0)
-                ip = m_p.MainWindowHandle
+                sidebar = p(0)
+                ip = sidebar.MainWindowHandle
                 ' GetWindowRect returns zero on failure, as with a process that has no main
                 ' window, so the position is left alone.
                 If GetWindowRect(ip.ToInt32, rcWindow) > 0 Then
