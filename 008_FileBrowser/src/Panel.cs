@@ -435,7 +435,7 @@ namespace FileBrowser
 				ISkinButton button = (ISkinButton)item.Value;
 				
 				// The same skin is used for the normal and the checked state.
-				button.Init(skinManager, (ISkinButtonParent)this, buttonId, buttonId, commandId);
+				button.Init(skinManager, this, buttonId, buttonId, commandId);
 				button.Create(this.Handle.ToInt32(), true);
 				commandId += 100; // all command IDs are unique
 			}
