@@ -19,16 +19,16 @@ namespace IPPanel
 		protected static readonly Regex regexIpInHTML = new Regex(@"\D*(?<ipaddr>(\d){1,3}\.(\d){1,3}\.(\d){1,3}\.(\d){1,3}).*",
 			RegexOptions.Compiled);
 
-		private String[] rn = new string[30];
-		private int ii = 0;
-        private int ii2 = 0;
-        private int ii3 = 0;
+		private String[] dnsLines = new string[30];
+		private int savedAdapterCount = 0;
+        private int nextAdapterMenuId = 0;
+        private int selectedCount = 0;
 
         private string[] NA = new string[50];
         private string[] NAT = new string[50];
-        private int iie4 =0;
-        private int iie5 = 0;
-        private int rnn;
+        private int selectedAdapterCount =0;
+        private int nextDnsTag = 0;
+        private int dnsLineCount;
       
 		private String strHostName = Dns.GetHostName();
 		private IPanel m_MyPanel = null;
@@ -37,11 +37,12 @@ namespace IPPanel
         private ISidebar m_sidebar;
 		private int m_panelCookie;
 		private IListOutput m_output;
-        private String sa, r1, r2, r3, r4, r5, r6, r7, r8, server, cb, IPA, EIP, PHIP, CAP, NAIP, HN, DSN, SN, DS, DOM, DG;
-		private bool? m_in = null;
-		private bool ish;
-		private bool ep = false;
-		private bool ipass = false;
+        private String dnsText, captionLine, hostNameLine, descriptionLine, subnetLine, gatewayLine, macLine,
+            domainLine, addressLine, server, rowText, IPA, EIP, PHIP, CAP, NAIP, HN, DSN, SN, DS, DOM, DG;
+		private bool? m_connected = null;
+		private bool separatorPending;
+		private bool adapterShown = false;
+		private bool ipRowsShown = false;
 
 		private Timer myTimer = new Timer();
 
@@ -540,7 +541,7 @@ namespace IPPanel
         {
             bool dag = true;
             m_output.Clear();
-            ipass = false;
+            ipRowsShown = false;
             // This is resolved once per refresh. The CIP loop keeps overwriting the same row, so
             // only the last address in AddressList is shown.
             IPHostEntry hostEntry = Dns.GetHostByName(strHostName);
@@ -594,25 +595,25 @@ namespace IPPanel
                 eip.SetUserData(0, 2);
             }
             // With dag always true, this reads as "either the local or the external IP row is
-            // shown". The single | evaluates both sides. ipass decides whether a blank separator
-            // row goes before the first adapter.
+            // shown". The single | evaluates both sides. ipRowsShown decides whether a blank
+            // separator row goes before the first adapter.
             if (CIP == dag | CEIP == dag)
-                ipass = true;
-            ep = false;
+                ipRowsShown = true;
+            adapterShown = false;
 
             try
             {
 
                 // Counts the non-empty entries in NA. Null slots throw and are skipped by the
-                // empty catch. The loop below reads NA[0..iie4), so a filled entry that comes
-                // after a gap is never shown.
-                iie4 = 0;
+                // empty catch. The loop below reads NA[0..selectedAdapterCount), so a filled entry
+                // that comes after a gap is never shown.
+                selectedAdapterCount = 0;
                 foreach (string str in NA)
                 {
                     try
                     {
                         if (str.Length > 0)
-                            iie4++;
+                            selectedAdapterCount++;
                     }
                     catch
                     {
@@ -620,9 +621,9 @@ namespace IPPanel
                 }
                 // A fresh WMI query runs for each selected adapter, and rows appear in the NA
                 // order, not the WMI order. A caption that is no longer present adds no rows.
-                for (int s = 0; s < iie4; s++)
+                for (int s = 0; s < selectedAdapterCount; s++)
                 {
-                    ish = true;
+                    separatorPending = true;
                     string na = NA[s];
                     String queryString = "SELECT * FROM Win32_NetworkAdapterConfiguration";
                     ManagementObjectSearcher obj = new ManagementObjectSearcher(queryString);
@@ -636,18 +637,18 @@ namespace IPPanel
                                 if (objReturn["Caption"].ToString() == na)
                                 {
                                     // The first adapter gets a separator only when IP rows come
-                                    // before it (CG). Every later adapter, with ep already set,
-                                    // gets one when CG2 is set. ish remembers whether the first
-                                    // separator was drawn, so the fallback path does not draw it
-                                    // twice.
-                                    if (ipass == true && ep == false)
+                                    // before it (CG). Every later adapter, with adapterShown
+                                    // already set, gets one when CG2 is set. separatorPending stays
+                                    // true until the first separator is drawn, so the fallback
+                                    // path does not draw it twice.
+                                    if (ipRowsShown == true && adapterShown == false)
                                         if (CG == true)
                                         {
                                             IListRow navg;
                                             navg = m_output.AddRow();
-                                            ish = false;
+                                            separatorPending = false;
                                         }
-                                    if (ep == true && CG2 == true)
+                                    if (adapterShown == true && CG2 == true)
                                     {
                                         IListRow navg2;
                                         navg2 = m_output.AddRow();
@@ -750,10 +751,10 @@ namespace IPPanel
                                         // DNS tags start at 11, above the fixed tags 1 to 10, so
                                         // that each server row gets its own tag and OnClick can
                                         // tell it apart. It is reset per adapter, so with several
-                                        // adapters the tags repeat and iie5 only counts the last
-                                        // adapter.
-                                        iie5 = 11;
-                                        bool dig = true;
+                                        // adapters the tags repeat and nextDnsTag only counts the
+                                        // last adapter.
+                                        nextDnsTag = 11;
+                                        bool firstDns = true;
                                         string[] dnsa = (string[])objReturn["DNSServerSearchOrder"];
                                         if (dnsa != null)
                                         {
@@ -762,21 +763,21 @@ namespace IPPanel
                                                 IListRow ds;
                                                 ds = m_output.AddRow();
                                                 if (VDS == false)
-                                                    if (dig == true)
+                                                    if (firstDns == true)
                                                     {
-                                                        dig = false;
+                                                        firstDns = false;
                                                         ds.SetText(DS + dns);
                                                     }
                                                     else ds.SetText(dns);
                                                 else
-                                                    if (dig == true)
+                                                    if (firstDns == true)
                                                     {
-                                                        dig = false;
+                                                        firstDns = false;
                                                         ds.SetText(DS + "\n" + dns);
                                                     }
                                                     else ds.SetText(dns);
-                                                ds.SetUserData(0, iie5);
-                                                iie5++;
+                                                ds.SetUserData(0, nextDnsTag);
+                                                nextDnsTag++;
                                             }
                                         }
                                         else
@@ -824,7 +825,7 @@ namespace IPPanel
                             }
                         }
                     }
-                    ep = true;
+                    adapterShown = true;
                 }
             }
             catch
@@ -841,7 +842,7 @@ namespace IPPanel
                             NA[0] = objReturn["Caption"].ToString();
 
 
-                            if (ipass == true && CG == true && ish == true)
+                            if (ipRowsShown == true && CG == true && separatorPending == true)
                             {
                                 IListRow navg;
                                 navg = m_output.AddRow();
@@ -939,8 +940,8 @@ namespace IPPanel
                             }
                             if (CDS == true)
                             {
-                                iie5 = 11;
-                                bool dig = true;
+                                nextDnsTag = 11;
+                                bool firstDns = true;
                                 string[] dnsa = (string[])objReturn["DNSServerSearchOrder"];
                                 if (dnsa != null)
                                 {
@@ -949,21 +950,21 @@ namespace IPPanel
                                         IListRow ds;
                                         ds = m_output.AddRow();
                                         if (VDS == false)
-                                            if (dig == true)
+                                            if (firstDns == true)
                                             {
-                                                dig = false;
+                                                firstDns = false;
                                                 ds.SetText(DS + dns);
                                             }
                                             else ds.SetText(dns);
                                         else
-                                            if (dig == true)
+                                            if (firstDns == true)
                                             {
-                                                dig = false;
+                                                firstDns = false;
                                                 ds.SetText(DS + "\n" + dns);
                                             }
                                             else ds.SetText(dns);
-                                        ds.SetUserData(0, iie5);
-                                        iie5++;
+                                        ds.SetUserData(0, nextDnsTag);
+                                        nextDnsTag++;
                                     }
                                 }
                                 else
@@ -1022,8 +1023,8 @@ namespace IPPanel
             // Each row's user data is a tag set in Updatet: 1 local IP, 2 external IP, 3 caption,
             // 4 host name, 5 description, 6 subnet, 7 MAC, 8 gateway, 9 domain, 10 adapter IP, and
             // 11 upward one per DNS server. The branches below copy whatever the tag stands for.
-            int rar = row.GetUserData(0);
-            if (rar == 1)
+            int rowTag = row.GetUserData(0);
+            if (rowTag == 1)
             {
                 IPHostEntry hostEntry = Dns.GetHostByName(strHostName);
                 if (hostEntry != null)
@@ -1032,7 +1033,7 @@ namespace IPPanel
                         Clipboard.SetDataObject(ipaddress.ToString(), true);
                 }
             }
-            if (rar == 2)
+            if (rowTag == 2)
             {
                 String url = "http://checkip.dyndns.org";
                 String response = null;
@@ -1062,64 +1063,64 @@ namespace IPPanel
                 if (response != null)
                     Clipboard.SetDataObject(response);
             }
-            if (rar == 3)
+            if (rowTag == 3)
             {
-                cb = row.GetText();
+                rowText = row.GetText();
                 // The label is stripped as a prefix, with the newline of the vertical layout.
-                String cbb = StripLabel(cb, CAP);
-                Clipboard.SetDataObject(cbb);
+                String rowValue = StripLabel(rowText, CAP);
+                Clipboard.SetDataObject(rowValue);
             }
-            if (rar == 4)
+            if (rowTag == 4)
             {
-                cb = row.GetText();
-                String cbb = StripLabel(cb, HN);
-                Clipboard.SetDataObject(cbb);
+                rowText = row.GetText();
+                String rowValue = StripLabel(rowText, HN);
+                Clipboard.SetDataObject(rowValue);
             }
-            if (rar == 5)
+            if (rowTag == 5)
             {
-                cb = row.GetText();
-                String cbb = StripLabel(cb, DSN);
-                Clipboard.SetDataObject(cbb);
+                rowText = row.GetText();
+                String rowValue = StripLabel(rowText, DSN);
+                Clipboard.SetDataObject(rowValue);
             }
-            if (rar == 6)
+            if (rowTag == 6)
             {
-                cb = row.GetText();
-                String cbb = StripLabel(cb, SN);
-                Clipboard.SetDataObject(cbb);
+                rowText = row.GetText();
+                String rowValue = StripLabel(rowText, SN);
+                Clipboard.SetDataObject(rowValue);
             }
-            if (rar == 7)
+            if (rowTag == 7)
             {
-                cb = row.GetText();
-                String cbb = StripLabel(cb, PHIP);
-                Clipboard.SetDataObject(cbb);
+                rowText = row.GetText();
+                String rowValue = StripLabel(rowText, PHIP);
+                Clipboard.SetDataObject(rowValue);
             }
-            if (rar == 8)
+            if (rowTag == 8)
             {
-                cb = row.GetText();
-                String cbb = StripLabel(cb, DG);
-                Clipboard.SetDataObject(cbb);
+                rowText = row.GetText();
+                String rowValue = StripLabel(rowText, DG);
+                Clipboard.SetDataObject(rowValue);
             }
-            if (rar == 9)
+            if (rowTag == 9)
             {
-                cb = row.GetText();
-                String cbb = StripLabel(cb, DOM);
-                Clipboard.SetDataObject(cbb);
+                rowText = row.GetText();
+                String rowValue = StripLabel(rowText, DOM);
+                Clipboard.SetDataObject(rowValue);
             }
-            if (rar == 10)
+            if (rowTag == 10)
             {
-                cb = row.GetText();
-                String cbb = StripLabel(cb, NAIP);
-                Clipboard.SetDataObject(cbb);
+                rowText = row.GetText();
+                String rowValue = StripLabel(rowText, NAIP);
+                Clipboard.SetDataObject(rowValue);
             }
 
-            // DNS rows are tagged 11, 12, 13 and so on, and iie5 ends one past the last tag
+            // DNS rows are tagged 11, 12, 13 and so on, and nextDnsTag ends one past the last tag
             // Updatet gave out.
-            for (int i = 11; i < iie5; i++)
-                if (rar == i)
+            for (int i = 11; i < nextDnsTag; i++)
+                if (rowTag == i)
                 {
-                    cb = row.GetText();
-                    String cbb = StripLabel(cb, DS);
-                    Clipboard.SetDataObject(cbb);
+                    rowText = row.GetText();
+                    String rowValue = StripLabel(rowText, DS);
+                    Clipboard.SetDataObject(rowValue);
                 }
 
         }
@@ -1243,14 +1244,14 @@ namespace IPPanel
 
             main.AddAttribute("sINI", Convert.ToString(ini));
 
-            ii = 0;
+            savedAdapterCount = 0;
             // Every NA slot is written, empty and null ones included, so the saved adapter list
             // always has the length of the array.
-            foreach (String sa in NA)
+            foreach (String caption in NA)
             {
                 IXmlBuilder na = nac.AddChild("sna");
-                na.AddAttribute("sNA", sa);
-                ii++;
+                na.AddAttribute("sNA", caption);
+                savedAdapterCount++;
             }
         }
 
@@ -1281,15 +1282,15 @@ namespace IPPanel
 						// state, checked every 5 seconds. The connection state is queried twice
 						// per tick, so a change between the two calls is handled on the next
 						// tick. Exceptions are swallowed so that the timer keeps running.
-						if ( IsConnectedToInternet() == true & m_in != true)
+						if ( IsConnectedToInternet() == true & m_connected != true)
 						{
-							m_in = true;
+							m_connected = true;
 							this.Updatet();
 							m_output.Invalidate();
 						}
-						if ( IsConnectedToInternet() == false & m_in != false)
+						if ( IsConnectedToInternet() == false & m_connected != false)
 						{
-							m_in = false;
+							m_connected = false;
 							this.Updatet();
 							m_output.Invalidate();
 						}
@@ -1326,7 +1327,7 @@ namespace IPPanel
                 // command 101 unless there are more than 100 adapters. NAT maps each id back to
                 // its caption for OnPrivateCommand. NAT has 50 slots, so more adapters than that
                 // overflow it.
-                ii2 = 1;
+                nextAdapterMenuId = 1;
                 String queryString = "SELECT * FROM Win32_NetworkAdapterConfiguration";
                 ManagementObjectSearcher obj = new ManagementObjectSearcher(queryString);
                 if (obj != null)
@@ -1338,14 +1339,14 @@ namespace IPPanel
                         foreach (ManagementObject objReturn in objReturns)
                         {
                             nat = objReturn["Caption"].ToString();
-                            NAT[ii2] = objReturn["Caption"].ToString();
+                            NAT[nextAdapterMenuId] = objReturn["Caption"].ToString();
                             // Each item is inserted at position 0, so the adapters end up in
                             // reverse order above the "rr" refresh item.
-                            m_sidebar.GetControlFactory().InsertMenuItem(menu.ToInt32(), 0, nat, ii2);
-                            ii2++;
+                            m_sidebar.GetControlFactory().InsertMenuItem(menu.ToInt32(), 0, nat, nextAdapterMenuId);
+                            nextAdapterMenuId++;
                         }
                     }
-                    m_sidebar.GetControlFactory().InsertMenuSeparator(menu.ToInt32(), ii2-1);
+                    m_sidebar.GetControlFactory().InsertMenuSeparator(menu.ToInt32(), nextAdapterMenuId-1);
                 }
 			}   
 
@@ -1363,7 +1364,7 @@ namespace IPPanel
 				Updatet();
 				m_output.Invalidate();
 			}
-            for (int i = 1; i < ii2+1; i++)
+            for (int i = 1; i < nextAdapterMenuId+1; i++)
                 if (id == i)
                 {
                     
@@ -1379,7 +1380,7 @@ namespace IPPanel
                     if (u != -1)
                     {
                         NA[u] = "";
-                        ii3 = 0;
+                        selectedCount = 0;
                         String queryString = "SELECT * FROM Win32_NetworkAdapterConfiguration";
                         ManagementObjectSearcher obj = new ManagementObjectSearcher(queryString);
                         if (obj != null)
@@ -1392,8 +1393,8 @@ namespace IPPanel
                                     int l = Array.IndexOf(NA, objReturn["Caption"].ToString());
                                     if (l != -1)
                                     {
-                                        na2[ii3] = objReturn["Caption"].ToString();
-                                        ii3++;
+                                        na2[selectedCount] = objReturn["Caption"].ToString();
+                                        selectedCount++;
                                     }
                                 }
                             }
@@ -1402,7 +1403,7 @@ namespace IPPanel
 
                     else
                     {
-                        ii3 = 0;
+                        selectedCount = 0;
                         String queryString = "SELECT * FROM Win32_NetworkAdapterConfiguration";
                         ManagementObjectSearcher obj = new ManagementObjectSearcher(queryString);
                         if (obj != null)
@@ -1415,13 +1416,13 @@ namespace IPPanel
                                     int l = Array.IndexOf(NA, objReturn["Caption"].ToString());
                                     if (l != -1)
                                     {
-                                        na2[ii3] = objReturn["Caption"].ToString();
-                                        ii3++;
+                                        na2[selectedCount] = objReturn["Caption"].ToString();
+                                        selectedCount++;
                                     }
                                     if (objReturn["Caption"].ToString() == NAT[i])
                                     {
-                                        na2[ii3] = objReturn["Caption"].ToString();
-                                        ii3++;
+                                        na2[selectedCount] = objReturn["Caption"].ToString();
+                                        selectedCount++;
                                     }
                                 }
                             }
@@ -1445,9 +1446,9 @@ namespace IPPanel
             if (id == 101)
                return 17;
             // Marks the adapters that are currently selected with image 12. For id 101, NAT would
-            // be indexed out of range, which is why the early return must stay first. iie4 comes
-            // from the last Updatet.
-            for (int i = 0; i < iie4; ++i)
+            // be indexed out of range, which is why the early return must stay first.
+            // selectedAdapterCount comes from the last Updatet.
+            for (int i = 0; i < selectedAdapterCount; ++i)
                 if (NAT[id] == NA[i])
                     return 12;
             return -1;
@@ -1485,8 +1486,8 @@ namespace IPPanel
             // enabled.
             if (CDE == true)
             {
-                int rar = row.GetUserData(0);
-                if (rar == 3)
+                int rowTag = row.GetUserData(0);
+                if (rowTag == 3)
                 {
                     String cpa = row.GetText();
                     // Rebuilds the WMI caption "[index] name" from the row text "label name
@@ -1516,8 +1517,8 @@ namespace IPPanel
 
 
                     // Each popup starts with no lines left from an earlier one.
-                    r1 = r2 = r3 = r4 = r5 = r6 = r7 = r8 = sa = null;
-                    rnn = 0;
+                    captionLine = hostNameLine = descriptionLine = subnetLine = gatewayLine = macLine = domainLine = addressLine = dnsText = null;
+                    dnsLineCount = 0;
                     String queryString = "SELECT * FROM Win32_NetworkAdapterConfiguration";
                     ManagementObjectSearcher obj = new ManagementObjectSearcher(queryString);
                     if (obj != null)
@@ -1532,105 +1533,105 @@ namespace IPPanel
                                 {
                                     if (CCAP == true)
                                     {
-                                        int ii = objReturn["Caption"].ToString().IndexOf("]");
-                                        string cc = objReturn["Caption"].ToString().Remove(0, ii < 0 ? 0 : ii + 2);
-                                        string ccn = objReturn["Caption"].ToString().Substring(0, ii + 1);
-                                        r1 = CAP + cc + "  " + ccn;
+                                        int closing = objReturn["Caption"].ToString().IndexOf("]");
+                                        string cc = objReturn["Caption"].ToString().Remove(0, closing < 0 ? 0 : closing + 2);
+                                        string ccn = objReturn["Caption"].ToString().Substring(0, closing + 1);
+                                        captionLine = CAP + cc + "  " + ccn;
                                     }
                                     if (CNAIP == true)
                                     {
                                         string[] naip = (string[])objReturn["IPAddress"];
                                         if (naip != null)
-                                            r8 = NAIP + string.Join(", ", naip);
-                                        else r8 = NAIP + "N/A";
+                                            addressLine = NAIP + string.Join(", ", naip);
+                                        else addressLine = NAIP + "N/A";
                                     }
                                     if (CPHIP == true)
                                     {
                                         try
                                         {
-                                            r6 = PHIP + objReturn["MACAddress"];
+                                            macLine = PHIP + objReturn["MACAddress"];
                                         }
                                         catch
                                         {
-                                            r6 = PHIP + "N/A";
+                                            macLine = PHIP + "N/A";
                                         }
                                     }
                                     if (CHN == true)
-                                        r2 = HN + objReturn["DNSHostName"];
+                                        hostNameLine = HN + objReturn["DNSHostName"];
                                     if (CDSN == true)
-                                        r3 = DSN + objReturn["Description"];
+                                        descriptionLine = DSN + objReturn["Description"];
                                     if (CSN == true)
                                     {
                                         string[] naip = (string[])objReturn["IPSubnet"];
                                         if (naip != null)
-                                            r4 = SN + string.Join(", ", naip);
-                                        else r4 = SN + "N/A";
+                                            subnetLine = SN + string.Join(", ", naip);
+                                        else subnetLine = SN + "N/A";
                                     }
                                     if (CDS == true)
                                     {
-                                        bool dig = true;
-                                        // rn holds one line per DNS server, with the label only on
-                                        // the first. It has 30 slots, so more servers than that
-                                        // would overflow.
-                                        rnn = 0;
+                                        bool firstDns = true;
+                                        // dnsLines holds one line per DNS server, with the label
+                                        // only on the first. It has 30 slots, so more servers than
+                                        // that would overflow.
+                                        dnsLineCount = 0;
                                         string[] dnsa = (string[])objReturn["DNSServerSearchOrder"];
                                         if (dnsa != null)
                                         {
                                             foreach (string dns in dnsa)
-                                                if (dig == true)
+                                                if (firstDns == true)
                                                 {
-                                                    dig = false;
-                                                    rn[rnn] = DS + dns;
-                                                    rnn++;
+                                                    firstDns = false;
+                                                    dnsLines[dnsLineCount] = DS + dns;
+                                                    dnsLineCount++;
                                                 }
                                                 else
                                                 {
-                                                    rn[rnn] = dns;
-                                                    rnn++;
+                                                    dnsLines[dnsLineCount] = dns;
+                                                    dnsLineCount++;
                                                 }
                                         }
                                         else
                                         {
-                                            rn[rnn] = DS + "N/A";
-                                            rnn++;
+                                            dnsLines[dnsLineCount] = DS + "N/A";
+                                            dnsLineCount++;
                                         }
                                     }
                                     if (CDOM == true)
                                     {
                                         try
                                         {
-                                            r7 = DOM + objReturn["DNSDomain"];
+                                            domainLine = DOM + objReturn["DNSDomain"];
                                         }
                                         catch
                                         {
-                                            r7 = DOM + "N/A";
+                                            domainLine = DOM + "N/A";
                                         }
                                     }
                                     if (CDG == true)
                                     {
                                         string[] dga = (string[])objReturn["DefaultIPGateway"];
                                         if (dga != null)
-                                            r5 = DG + string.Join(", ", dga) + "\r\n";
-                                        else r5 = DG + "N/A";
+                                            gatewayLine = DG + string.Join(", ", dga) + "\r\n";
+                                        else gatewayLine = DG + "N/A";
                                     }
                                 }
                             }
                         }
                     }
 
-                    bool vf = true;
+                    bool firstLine = true;
 
-                    for (int j = 0; j < rnn; j++)
-                        if (vf == true)
+                    for (int j = 0; j < dnsLineCount; j++)
+                        if (firstLine == true)
                         {
-                            sa = "" + rn[j];
-                            vf = false;
+                            dnsText = "" + dnsLines[j];
+                            firstLine = false;
                         }
-                        else sa = sa + "\r\n" + rn[j];
+                        else dnsText = dnsText + "\r\n" + dnsLines[j];
                     // Lines for checks that are switched off, or a caption that matches no
                     // adapter, stay empty.
-                    navgdet.Set(r1 + "\r\n" + r8 + "\r\n" + r6 + "\r\n" + r2 + "\r\n" + r3 + "\r\n" + r4 + "\r\n" +
-                        sa + "\r\n" + r7 + "\r\n" + r5);
+                    navgdet.Set(captionLine + "\r\n" + addressLine + "\r\n" + macLine + "\r\n" + hostNameLine + "\r\n" +
+                        descriptionLine + "\r\n" + subnetLine + "\r\n" + dnsText + "\r\n" + domainLine + "\r\n" + gatewayLine);
 
 
                     list.TakeoverDetails(navgdet, row);
