@@ -819,10 +819,10 @@ namespace IPPanel
 		{
 			get
 			{
-				string[] xx=new string[lb1.SelectedItems.Count];
+				string[] captions=new string[lb1.SelectedItems.Count];
 				for (int i=0;i<lb1.SelectedItems.Count;i++)
-					xx[i]=lb1.SelectedItems[i].ToString();
-				return xx;
+					captions[i]=lb1.SelectedItems[i].ToString();
+				return captions;
 			}
 			set {  }
 		}

@@ -1295,7 +1295,7 @@ namespace IPPanel
 							m_output.Invalidate();
 						}
 			}
-			catch(Exception e)
+			catch(Exception)
 			{
 			}
 		}

@@ -48,20 +48,19 @@ namespace IPpanel
 
             try
             {
-                Assembly m_asm = Assembly.GetExecutingAssembly();
-                string[] Resources = m_asm.GetManifestResourceNames();
+                Assembly assembly = Assembly.GetExecutingAssembly();
                 
                 // GetManifestResourceStream returns null when no resource has this exact name, and
                 // new Icon then throws, so the catch skips the remaining icons but registration
                 // still runs.
-                System.IO.Stream strm = m_asm.GetManifestResourceStream("Icon2.ico");
+                System.IO.Stream strm = assembly.GetManifestResourceStream("Icon2.ico");
                 // Requests the 16x16 image from the icon file to match the small icon size the
                 // panel list uses.
                 icon = new Icon(strm, 16, 16);
                 strm.Close();
                 icons.Images.Add(icon);
 
-                System.IO.Stream strm1 = m_asm.GetManifestResourceStream("Icon1.ico");
+                System.IO.Stream strm1 = assembly.GetManifestResourceStream("Icon1.ico");
                 icon1 = new Icon(strm1, 16, 16);
                 strm1.Close();
                 icons.Images.Add(icon1);
