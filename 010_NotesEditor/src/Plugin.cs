@@ -49,7 +49,6 @@ namespace NotesEditor
 			try
 			{
 				Assembly resources = Assembly.GetExecutingAssembly();
-				string[] names = resources.GetManifestResourceNames();		
 				
 				Stream IconStream = 
 					resources.GetManifestResourceStream("Icon.ico");
