@@ -293,25 +293,25 @@ namespace NotesEditor
 					// Maps the row's color code back to the untranslated English name.
 					// InitializeNotes compares against those literals, so settings read back the
 					// same under any UI language.
-					int x = m_notes.GetRow(i).GetUserData(0);
+					int colorCode = m_notes.GetRow(i).GetUserData(0);
 					IXmlBuilder colorchild = colornode.AddChild("color");
-					if (x == 1)
+					if (colorCode == 1)
 						colorchild.AddAttribute("color","Black");
-					if (x == 2)
+					if (colorCode == 2)
 						colorchild.AddAttribute("color","Red");
-					if (x == 3)
+					if (colorCode == 3)
 						colorchild.AddAttribute("color","Green");
-					if (x == 4)
+					if (colorCode == 4)
 						colorchild.AddAttribute("color","Yellow");
-					if (x == 5)
+					if (colorCode == 5)
 						colorchild.AddAttribute("color","Blue");
-					if (x == 6)
+					if (colorCode == 6)
 						colorchild.AddAttribute("color","Purple");
-					if (x == 7)
+					if (colorCode == 7)
 						colorchild.AddAttribute("color","Orange");
-					if (x == 8)
+					if (colorCode == 8)
 						colorchild.AddAttribute("color","White");
-					if (x == 9)
+					if (colorCode == 9)
 						colorchild.AddAttribute("color","Turquoise");	
 				}
 			}
@@ -542,25 +542,25 @@ namespace NotesEditor
 			{
 				anote.SetNote(row.GetText());
 				anote.setsdn(SDN);
-				int xx;
-				xx = row.GetUserData(0);
-				if (xx == 1)
+				int colorCode;
+				colorCode = row.GetUserData(0);
+				if (colorCode == 1)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("Black"));
-				if (xx == 2)
+				if (colorCode == 2)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("Red"));
-				if (xx == 3)
+				if (colorCode == 3)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("Green"));
-				if (xx == 4)
+				if (colorCode == 4)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("Yellow"));
-				if (xx == 5)
+				if (colorCode == 5)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("Blue"));
-				if (xx == 6)
+				if (colorCode == 6)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("Purple"));
-				if (xx == 7)
+				if (colorCode == 7)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("Orange"));
-				if (xx == 8)
+				if (colorCode == 8)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("White"));
-				if (xx == 9)
+				if (colorCode == 9)
 					anote.setcolor(m_sidebar.GetTranslator().TranslateCommand("Turquoise"));
 					
 				anote.ShowDialog(this);
@@ -722,12 +722,12 @@ namespace NotesEditor
 		void DesktopSidebar.IListOutputParent.OnShowDetails(IListOutput list, IListRow row) 
 		{
 			ITextDetailsWnd details = m_sidebar.GetControlFactory().CreateTextDetailsWnd();
-			((IDetailsWnd)details).Init(m_sidebar.GetGlobalSettings(), m_sidebar.GetSkinManager(), m_panelConfig, this, m_sidebar.GetTranslator().TranslateCommand("Notec"));
+			details.Init(m_sidebar.GetGlobalSettings(), m_sidebar.GetSkinManager(), m_panelConfig, this, m_sidebar.GetTranslator().TranslateCommand("Notec"));
 			DesktopSidebar.tagPOINT offset;
 			offset.x = 0; offset.y = 0;
 			DesktopSidebar.tagSIZE size;
 			size.cx=0; size.cy=0;
-			((IDetailsWnd)details).Create(this.Handle.ToInt32(), 3, ref offset, ref size);
+			details.Create(this.Handle.ToInt32(), 3, ref offset, ref size);
 			details.Set(row.GetText());
 			
 			// now show the details!
