@@ -157,14 +157,14 @@ namespace SimpleCalendar
 			try
 			{
 				DesktopSidebar.ISkinManager skinMgr = m_sidebar.GetSkinManager();
-				DesktopSidebar.ISkinElement calendarElement = skinMgr.Get(skinMgr.Name2Id("SimpleCalendar.calendar"), 0);
+				DesktopSidebar.ISkinElement calendarElement = skinMgr.Get(skinMgr.Name2Id("SimpleCalendar.calendar"), DesktopSidebar.ESkinState.normal);
 
 				// Color.FromArgb(int) takes the high byte of the value as alpha.
 				monthCalendar.BackColor = Color.FromArgb((int)calendarElement.GetFillColor());
-				monthCalendar.Font = new Font(calendarElement.GetFontFamily(), (float)calendarElement.GetFontSize(), (FontStyle)calendarElement.GetFontStyle());
+				monthCalendar.Font = new Font(calendarElement.GetFontFamily(), calendarElement.GetFontSize(), (FontStyle)calendarElement.GetFontStyle());
 				monthCalendar.ForeColor = Color.FromArgb((int)calendarElement.GetTextColor());
 
-				DesktopSidebar.ISkinElement titleElement = skinMgr.Get(skinMgr.Name2Id("SimpleCalendar.calendarTitle"), 0);
+				DesktopSidebar.ISkinElement titleElement = skinMgr.Get(skinMgr.Name2Id("SimpleCalendar.calendarTitle"), DesktopSidebar.ESkinState.normal);
 				monthCalendar.TitleBackColor = Color.FromArgb((int)titleElement.GetFillColor());
 				monthCalendar.TitleForeColor = Color.FromArgb((int)titleElement.GetTextColor());
 			}
