@@ -31,8 +31,8 @@ namespace StartMenu
         const uint WM_SYSCOMMAND = 0x112;
         const uint SC_TASKLIST = 0xF130;
 
-        const uint SWP_NOZORDED = 0x0001;
-        const uint SWP_NOSIZE = 0x0004;
+        const uint SWP_NOSIZE = 0x0001;
+        const uint SWP_NOZORDER = 0x0004;
 
 		private ISkinButton startButton;
 		private int m_panelCookie;
@@ -137,7 +137,7 @@ namespace StartMenu
             int y = this.PointToScreen(new Point(0, 0)).Y;
             // SWP_NOSIZE makes the 0, 0 size ignored, so only the position changes and the z-order
             // is kept.
-            SetWindowPos(start, IntPtr.Zero, x, y, 0, 0, SWP_NOSIZE | SWP_NOZORDED);
+            SetWindowPos(start, IntPtr.Zero, x, y, 0, 0, SWP_NOSIZE | SWP_NOZORDER);
 		}
 
 		public void OnDrawBackground(ISkinButton button, IGraphics graphics)
