@@ -832,7 +832,7 @@ Public Class Panel
     ''' This is passed as the GetThumbnailImage abort callback. It returns the default False, so
     ''' thumbnail creation is never aborted.
     ''' </summary>
-    Private Function test() As Boolean
+    Private Function ThumbnailCallback() As Boolean
 
     End Function
     ''' <summary>
@@ -845,7 +845,7 @@ Public Class Panel
                 If Not PictureBox1.Image Is Nothing Then
                     PictureBox1.Image.Dispose()
                 End If
-                PictureBox1.Image = New Bitmap(actualWallpaper1Path).GetThumbnailImage(PictureBox1.Width, PictureBox1.Height, AddressOf test, Nothing)
+                PictureBox1.Image = New Bitmap(actualWallpaper1Path).GetThumbnailImage(PictureBox1.Width, PictureBox1.Height, AddressOf ThumbnailCallback, Nothing)
             Else
                 If Not PictureBox1.Image Is Nothing Then
                     PictureBox1.Image.Dispose()
@@ -857,7 +857,7 @@ Public Class Panel
                 If Not PictureBox2.Image Is Nothing Then
                     PictureBox2.Image.Dispose()
                 End If
-                PictureBox2.Image = New Bitmap(actualWallpaper2Path).GetThumbnailImage(PictureBox2.Width, PictureBox2.Height, AddressOf test, Nothing)
+                PictureBox2.Image = New Bitmap(actualWallpaper2Path).GetThumbnailImage(PictureBox2.Width, PictureBox2.Height, AddressOf ThumbnailCallback, Nothing)
             Else
                 If Not PictureBox2.Image Is Nothing Then
                     PictureBox2.Image.Dispose()
@@ -868,7 +868,7 @@ Public Class Panel
                 If Not PictureBox3.Image Is Nothing Then
                     PictureBox3.Image.Dispose()
                 End If
-                PictureBox3.Image = New Bitmap(actualWallpaper3Path).GetThumbnailImage(PictureBox3.Width, PictureBox3.Height, New System.Drawing.Image.GetThumbnailImageAbort(AddressOf test), Nothing)
+                PictureBox3.Image = New Bitmap(actualWallpaper3Path).GetThumbnailImage(PictureBox3.Width, PictureBox3.Height, New System.Drawing.Image.GetThumbnailImageAbort(AddressOf ThumbnailCallback), Nothing)
             Else
                 If Not PictureBox3.Image Is Nothing Then
                     PictureBox3.Image.Dispose()
@@ -879,7 +879,7 @@ Public Class Panel
                 If Not PictureBox4.Image Is Nothing Then
                     PictureBox4.Image.Dispose()
                 End If
-                PictureBox4.Image = New Bitmap(actualWallpaper4Path).GetThumbnailImage(PictureBox4.Width, PictureBox4.Height, AddressOf test, Nothing)
+                PictureBox4.Image = New Bitmap(actualWallpaper4Path).GetThumbnailImage(PictureBox4.Width, PictureBox4.Height, AddressOf ThumbnailCallback, Nothing)
             Else
                 If Not PictureBox4.Image Is Nothing Then
                     PictureBox4.Image.Dispose()

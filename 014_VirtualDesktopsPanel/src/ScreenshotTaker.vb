@@ -40,7 +40,7 @@ Public Class ScreenshotTaker
         g.Dispose()
 
         ' 265x200 keeps roughly the 4:3 shape of a 1024x768 screen (1.325 against 1.333).
-        Dim images As Bitmap = CType(bmp.GetThumbnailImage(265, 200, New Image.GetThumbnailImageAbort(AddressOf test), New IntPtr()), Bitmap)
+        Dim images As Bitmap = CType(bmp.GetThumbnailImage(265, 200, New Image.GetThumbnailImageAbort(AddressOf ThumbnailCallback), New IntPtr()), Bitmap)
         bmp.Dispose()
         GC.Collect()
 
@@ -69,7 +69,7 @@ Public Class ScreenshotTaker
     End Function
 
 
-    Private Function test() As Boolean
+    Private Function ThumbnailCallback() As Boolean
 
     End Function
 End Class

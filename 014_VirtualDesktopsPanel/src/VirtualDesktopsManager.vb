@@ -119,7 +119,7 @@ Public Class VirtualDesktopsManager
                 ' Width / 4 is floating division and is rounded to the nearest even integer when
                 ' passed as Integer. For example, 1366 / 4 = 341.5 becomes 342. The blank branch
                 ' uses \, which gives 341. At 1024x768 both give 256x192.
-                myBitmap1 = Image.FromFile(wallpaper1Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                myBitmap1 = Image.FromFile(wallpaper1Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
             End If
         Else
             If useHighQualityScreenshots Then
@@ -133,7 +133,7 @@ Public Class VirtualDesktopsManager
             If useHighQualityScreenshots Then
                 myBitmap2 = Image.FromFile(wallpaper2Path)
             Else
-                myBitmap2 = Image.FromFile(wallpaper2Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                myBitmap2 = Image.FromFile(wallpaper2Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
             End If
         Else
             If useHighQualityScreenshots Then
@@ -147,7 +147,7 @@ Public Class VirtualDesktopsManager
             If useHighQualityScreenshots Then
                 myBitmap3 = Image.FromFile(wallpaper3Path)
             Else
-                myBitmap3 = Image.FromFile(wallpaper3Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                myBitmap3 = Image.FromFile(wallpaper3Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
             End If
         Else
             If useHighQualityScreenshots Then
@@ -161,7 +161,7 @@ Public Class VirtualDesktopsManager
             If useHighQualityScreenshots Then
                 myBitmap4 = Image.FromFile(wallpaper4Path)
             Else
-                myBitmap4 = Image.FromFile(wallpaper4Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                myBitmap4 = Image.FromFile(wallpaper4Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
             End If
         Else
             If useHighQualityScreenshots Then
@@ -180,7 +180,7 @@ Public Class VirtualDesktopsManager
     ''' GetThumbnailImage requires an abort callback. This body returns the default False, so no
     ''' thumbnail is ever cut short.
     ''' </summary>
-    Private Function test() As Boolean
+    Private Function ThumbnailCallback() As Boolean
 
     End Function
 
@@ -229,28 +229,28 @@ Public Class VirtualDesktopsManager
                             ' In low quality mode the capture goes into the current bitmap, which
                             ' is then replaced by a new quarter-size thumbnail of it.
                             myScreenshotTaker.GetDesktopScreenshot(myBitmap1)
-                            myBitmap1 = myBitmap1.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                            myBitmap1 = myBitmap1.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
                         End If
                     ElseIf myCurrentDesktop = 2 Then
                         If useHighQualityScreenshots Then
                             myScreenshotTaker.GetDesktopScreenshot(myBitmap2)
                         Else
                             myScreenshotTaker.GetDesktopScreenshot(myBitmap2)
-                            myBitmap2 = myBitmap2.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                            myBitmap2 = myBitmap2.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
                         End If
                     ElseIf myCurrentDesktop = 3 Then
                         If useHighQualityScreenshots Then
                             myScreenshotTaker.GetDesktopScreenshot(myBitmap3)
                         Else
                             myScreenshotTaker.GetDesktopScreenshot(myBitmap3)
-                            myBitmap3 = myBitmap3.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                            myBitmap3 = myBitmap3.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
                         End If
                     ElseIf myCurrentDesktop = 4 Then
                         If useHighQualityScreenshots Then
                             myScreenshotTaker.GetDesktopScreenshot(myBitmap4)
                         Else
                             myScreenshotTaker.GetDesktopScreenshot(myBitmap4)
-                            myBitmap4 = myBitmap4.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                            myBitmap4 = myBitmap4.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
                         End If
                     End If
                 End If
@@ -422,28 +422,28 @@ Public Class VirtualDesktopsManager
                     myScreenshotTaker.GetDesktopScreenshot(myBitmap1)
                 Else
                     myScreenshotTaker.GetDesktopScreenshot(myBitmap1)
-                    myBitmap1 = myBitmap1.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                    myBitmap1 = myBitmap1.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
                 End If
             ElseIf myCurrentDesktop = 2 Then
                 If useHighQualityScreenshots Then
                     myScreenshotTaker.GetDesktopScreenshot(myBitmap2)
                 Else
                     myScreenshotTaker.GetDesktopScreenshot(myBitmap2)
-                    myBitmap2 = myBitmap2.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                    myBitmap2 = myBitmap2.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
                 End If
             ElseIf myCurrentDesktop = 3 Then
                 If useHighQualityScreenshots Then
                     myScreenshotTaker.GetDesktopScreenshot(myBitmap3)
                 Else
                     myScreenshotTaker.GetDesktopScreenshot(myBitmap3)
-                    myBitmap3 = myBitmap3.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                    myBitmap3 = myBitmap3.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
                 End If
             ElseIf myCurrentDesktop = 4 Then
                 If useHighQualityScreenshots Then
                     myScreenshotTaker.GetDesktopScreenshot(myBitmap4)
                 Else
                     myScreenshotTaker.GetDesktopScreenshot(myBitmap4)
-                    myBitmap4 = myBitmap4.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                    myBitmap4 = myBitmap4.GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
                 End If
             End If
         End If
@@ -459,7 +459,7 @@ Public Class VirtualDesktopsManager
             If useHighQualityScreenshots Then
                 myBitmap1 = Image.FromFile(wallpaper1Path)
             Else
-                myBitmap1 = Image.FromFile(wallpaper1Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                myBitmap1 = Image.FromFile(wallpaper1Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
             End If
         Else
             If useHighQualityScreenshots Then
@@ -473,7 +473,7 @@ Public Class VirtualDesktopsManager
             If useHighQualityScreenshots Then
                 myBitmap2 = Image.FromFile(wallpaper2Path)
             Else
-                myBitmap2 = Image.FromFile(wallpaper2Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                myBitmap2 = Image.FromFile(wallpaper2Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
             End If
         Else
             If useHighQualityScreenshots Then
@@ -487,7 +487,7 @@ Public Class VirtualDesktopsManager
             If useHighQualityScreenshots Then
                 myBitmap3 = Image.FromFile(wallpaper3Path)
             Else
-                myBitmap3 = Image.FromFile(wallpaper3Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                myBitmap3 = Image.FromFile(wallpaper3Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
             End If
         Else
             If useHighQualityScreenshots Then
@@ -501,7 +501,7 @@ Public Class VirtualDesktopsManager
             If useHighQualityScreenshots Then
                 myBitmap4 = Image.FromFile(wallpaper4Path)
             Else
-                myBitmap4 = Image.FromFile(wallpaper4Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf test, Nothing)
+                myBitmap4 = Image.FromFile(wallpaper4Path).GetThumbnailImage(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Width / 4, System.Windows.Forms.Screen.PrimaryScreen.Bounds.Size.Height / 4, AddressOf ThumbnailCallback, Nothing)
             End If
         Else
             If useHighQualityScreenshots Then
