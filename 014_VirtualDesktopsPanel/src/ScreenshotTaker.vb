@@ -12,18 +12,17 @@ Public Class ScreenshotTaker
     Private hwnd As IntPtr
     Private imageFilename As String
     Public Function GetDesktopScreenshot(ByRef bitbuffer As Bitmap) As Bitmap
-       Dim screenshot As Bitmap
         ' The caller's bitmap is disposed and replaced through ByRef, so it must not be Nothing.
         bitbuffer.Dispose()
         bitbuffer = New Bitmap(Screen.PrimaryScreen.Bounds.Size.Width, Screen.PrimaryScreen.Bounds.Size.Height)
         Dim g As Graphics = Graphics.FromImage(bitbuffer)
         ' A zero window handle gives the DC of the whole screen.
-        Dim c As Int32 = GetDC(New IntPtr)
-        Dim e As IntPtr = g.GetHdc
-        Dim d As Int32 = BitBlt(e.ToInt32, 0, 0, sWidth, sHeight, c, 0, 0, SRCCOPY)
-        ReleaseDC(hwnd, c)
+        Dim screenDC As Int32 = GetDC(New IntPtr)
+        Dim bufferDC As IntPtr = g.GetHdc
+        BitBlt(bufferDC.ToInt32, 0, 0, sWidth, sHeight, screenDC, 0, 0, SRCCOPY)
+        ReleaseDC(hwnd, screenDC)
         ' The Graphics object cannot draw while its HDC is held.
-        g.ReleaseHdc(e)
+        g.ReleaseHdc(bufferDC)
         g.Dispose()
         GC.Collect()
         Return bitbuffer
@@ -32,21 +31,21 @@ Public Class ScreenshotTaker
     Public Function GetGrayscaleDesktopScreenshot() As Bitmap
         Dim bmp As New Bitmap(sWidth, sHeight)
         Dim g As Graphics = Graphics.FromImage(bmp)
-        Dim c As Int32 = GetDC(New IntPtr())
-        Dim e As IntPtr = g.GetHdc
-        Dim d As Int32 = BitBlt(e.ToInt32, 0, 0, sWidth, sHeight, c, 0, 0, SRCCOPY)
-        ReleaseDC(hwnd, c)
-        g.ReleaseHdc(e)
+        Dim screenDC As Int32 = GetDC(New IntPtr())
+        Dim bufferDC As IntPtr = g.GetHdc
+        BitBlt(bufferDC.ToInt32, 0, 0, sWidth, sHeight, screenDC, 0, 0, SRCCOPY)
+        ReleaseDC(hwnd, screenDC)
+        g.ReleaseHdc(bufferDC)
         g.Dispose()
 
         ' 265x200 keeps roughly the 4:3 shape of a 1024x768 screen (1.325 against 1.333).
-        Dim images As Bitmap = CType(bmp.GetThumbnailImage(265, 200, New Image.GetThumbnailImageAbort(AddressOf ThumbnailCallback), New IntPtr()), Bitmap)
+        Dim thumbnail As Bitmap = CType(bmp.GetThumbnailImage(265, 200, New Image.GetThumbnailImageAbort(AddressOf ThumbnailCallback), New IntPtr()), Bitmap)
         bmp.Dispose()
         GC.Collect()
 
-        ConvertToGrayscale(images)
+        ConvertToGrayscale(thumbnail)
 
-        Return images
+        Return thumbnail
     End Function
 
     ''' <summary>
