@@ -428,17 +428,12 @@ Public Class Panel
             m_panelConfig.SetHeight(42)
         ElseIf showWallpaperButtons = True Then
             Dim width As Integer
-            Dim width_temp As Integer
-            Dim height_temp As Integer
             Dim height As Integer
             ' Each thumbnail is half the panel width less the gaps, with the height in the primary
             ' screen's aspect ratio. For example, a width of 256 gives 125, and on a 1920x1080
             ' screen 125*1080/1920 is about 70.
-            width_temp = CInt((Me.Size.Width - 6) / 2)
-            height_temp = CInt((width_temp * Screen.PrimaryScreen.Bounds.Size.Height) / Screen.PrimaryScreen.Bounds.Size.Width)
-
-            height = height_temp
-            width = width_temp
+            width = CInt((Me.Size.Width - 6) / 2)
+            height = CInt((width * Screen.PrimaryScreen.Bounds.Size.Height) / Screen.PrimaryScreen.Bounds.Size.Width)
 
             PictureBox1.Size = New Size(width, height)
             PictureBox2.Size = New Size(width, height)
