@@ -143,7 +143,7 @@ namespace WirelessPanel
 			if(showdet == true)
 			{
 				ITextDetailsWnd wnd = m_sidebar.GetControlFactory().CreateTextDetailsWnd();
-				IDetailsWnd details = (IDetailsWnd)wnd;
+				IDetailsWnd details = wnd;
 				details.Init(m_sidebar.GetGlobalSettings(), m_sidebar.GetSkinManager(), m_config, this, "Wireless Details");
 				tagPOINT posBarChart = new tagPOINT();
 				tagSIZE size = new tagSIZE();
