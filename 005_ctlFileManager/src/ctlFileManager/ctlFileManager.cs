@@ -481,30 +481,30 @@ namespace ctlFileManager
         }
         private String[] PConcatStringArrays(String[] str1, String[] str2)
         {
-            int o1 = 0;
-            int o2 = 0;
+            int intCount1 = 0;
+            int intCount2 = 0;
             int x;
-            int xx = 0;
+            int intNext = 0;
 
             if (str1 != null)
-                o1 = str1.GetUpperBound(0) + 1;
+                intCount1 = str1.GetUpperBound(0) + 1;
             if (str2 != null)
-                o2 = str2.GetUpperBound(0) + 1;
+                intCount2 = str2.GetUpperBound(0) + 1;
 
             // Returns null when both are empty, or the other array itself when only one is empty,
             // so the result may share its array with an input.
-            if (o1 == 0 && o2 == 0)
+            if (intCount1 == 0 && intCount2 == 0)
                 return (null);
-            if (o1 == 0)
+            if (intCount1 == 0)
                 return (str2);
-            if (o2 == 0)
+            if (intCount2 == 0)
                 return (str1);
 
-            String[] strRetVal = new string[o1 + o2];
-            for (x = 0; x < o1; x++)
-                strRetVal[xx++] = str1[x];
-            for (x = 0; x < o2; x++)
-                strRetVal[xx++] = str2[x];
+            String[] strRetVal = new string[intCount1 + intCount2];
+            for (x = 0; x < intCount1; x++)
+                strRetVal[intNext++] = str1[x];
+            for (x = 0; x < intCount2; x++)
+                strRetVal[intNext++] = str2[x];
 
             return (strRetVal);
         }
